@@ -1,0 +1,6 @@
+''' <summary>
+''' Empty code-behind; the multiline text box is set up in the designer partial.
+''' </summary>
+Public Class frmTest
+
+End Class

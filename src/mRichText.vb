@@ -1,0 +1,203 @@
+Imports System.Text.RegularExpressions
+Imports System.Drawing.Drawing2D
+'''<summary>
+''' routines for working with windows forms RichTextBoxes
+''' </summary>
+Module mRichText
+
+    ''' <summary>
+    ''' Appends sStr and formats only that part: bold when Bold1Italic2 is 1, italic for any other
+    ''' value. A FontSize of 0 means the box's own size.
+    ''' </summary>
+    Public Sub AppendTextRT(ByRef rtbBox As System.Windows.Forms.RichTextBox, sStr As String, Bold1Italic2 As Integer, Optional FontSize As Single = 0)
+        Dim iOldLen As Integer
+        iOldLen = rtbBox.TextLength
+        ' Assigning Text replaces the whole content as plain text, so formatting applied earlier
+        ' is lost.
+        rtbBox.Text = rtbBox.Text + sStr
+        rtbBox.SelectionStart = iOldLen
+        rtbBox.SelectionLength = sStr.Length
+        If FontSize = 0 Then FontSize = rtbBox.Font.Size
+        If Bold1Italic2 = 1 Then
+            rtbBox.SelectionFont = New Font(rtbBox.Font.OriginalFontName, FontSize, Drawing.FontStyle.Bold)
+        Else
+            rtbBox.SelectionFont = New Font(rtbBox.Font.OriginalFontName, FontSize, Drawing.FontStyle.Italic)
+        End If
+        ' Collapsing the selection leaves the caret at the start of the appended text.
+        rtbBox.SelectionLength = 0
+    End Sub
+
+    ''' <summary>
+    ''' Only the first occurrence that Find returns is formatted.
+    ''' </summary>
+    Public Sub HighlightTextRT(ByRef rtbBox As System.Windows.Forms.RichTextBox, sStr As String, Bold1Italic2 As Integer, Optional FontSize As Single = 0)
+        Dim iStrPos As Integer
+        iStrPos = rtbBox.Find(sStr)
+        rtbBox.SelectionStart = iStrPos
+        rtbBox.SelectionLength = sStr.Length
+        If FontSize = 0 Then FontSize = rtbBox.Font.Size
+        If Bold1Italic2 = 1 Then
+            rtbBox.SelectionFont = New Font(rtbBox.Font.OriginalFontName, FontSize, Drawing.FontStyle.Bold)
+        Else
+            rtbBox.SelectionFont = New Font(rtbBox.Font.OriginalFontName, FontSize, Drawing.FontStyle.Italic)
+        End If
+        rtbBox.SelectionLength = 0
+    End Sub
+
+    Public Sub HighlightMultTextRT(ByRef rtbBox As System.Windows.Forms.RichTextBox, sStr As String, Bold1Italic2 As Integer, Optional FontSize As Single = 0)
+        Dim sRTBtext As String
+        'This finds and hilights all words
+
+        sRTBtext = rtbBox.Text
+        ' sStr goes into the pattern unescaped, so characters such as "." or "(" act as regex
+        ' syntax. Matches are whole words and ignore case.
+        Dim MyWord As Regex = New Regex("\b" + sStr + "\b", RegexOptions.IgnoreCase)
+        Dim match As MatchCollection = MyWord.Matches(sRTBtext)
+        Dim m As Match
+
+        If FontSize = 0 Then FontSize = rtbBox.Font.Size
+        For Each m In match
+            rtbBox.SelectionStart = m.Index
+            rtbBox.SelectionLength = m.Length
+
+            If Bold1Italic2 = 1 Then
+                rtbBox.SelectionFont = New Font(rtbBox.Font.OriginalFontName, FontSize, Drawing.FontStyle.Bold)
+            Else
+                rtbBox.SelectionFont = New Font(rtbBox.Font.OriginalFontName, FontSize, Drawing.FontStyle.Italic)
+            End If
+            rtbBox.SelectionLength = 0
+        Next
+    End Sub
+
+#Region "Find text within a RTF box"
+    ''' <summary>
+    ''' Each branch maps the match-case, whole-word and direction choices to one RichTextBoxFinds
+    ''' combination. Find selects the match it returns, and -1 means no match.
+    ''' </summary>
+    Public Sub FindInRTF(Richtextbox1 As System.Windows.Forms.RichTextBox, sSearchText As String, bMatchCase As Boolean, bWholeWord As Boolean, bSearchDown As Boolean)
+        Dim iFoundAt As Integer
+        'Input string, Match case check, Search down radio button
+        If bMatchCase = True Then
+            If bWholeWord Then
+                If bSearchDown Then
+                    iFoundAt = Richtextbox1.Find(sSearchText, RichTextBoxFinds.MatchCase Or RichTextBoxFinds.WholeWord)
+                Else
+                    iFoundAt = Richtextbox1.Find(sSearchText, RichTextBoxFinds.MatchCase Or RichTextBoxFinds.WholeWord Or RichTextBoxFinds.Reverse)
+                End If
+            Else
+                If bSearchDown Then
+                    iFoundAt = Richtextbox1.Find(sSearchText, RichTextBoxFinds.MatchCase)
+                Else
+                    iFoundAt = Richtextbox1.Find(sSearchText, RichTextBoxFinds.MatchCase Or RichTextBoxFinds.Reverse)
+                End If
+            End If
+        Else
+            If bWholeWord Then
+                If bSearchDown Then
+                    iFoundAt = Richtextbox1.Find(sSearchText, RichTextBoxFinds.WholeWord)
+                Else
+                    iFoundAt = Richtextbox1.Find(sSearchText, RichTextBoxFinds.WholeWord Or RichTextBoxFinds.Reverse)
+                End If
+            Else
+                If bSearchDown Then
+                    iFoundAt = Richtextbox1.Find(sSearchText)
+                Else
+                    iFoundAt = Richtextbox1.Find(sSearchText, RichTextBoxFinds.Reverse)
+                End If
+            End If
+        End If
+        If iFoundAt = -1 Then MsgBox("The text: " & sSearchText & " is not found.")
+    End Sub
+    ''' <summary>
+    ''' Colours every match orange rather than moving to the next one. Find selects each match, and
+    ''' SelectionBackColor acts on that selection.
+    ''' </summary>
+    Public Sub FindNextInRTF(Richtextbox1 As System.Windows.Forms.RichTextBox, sSearchText As String, bMatchCase As Boolean, bWholeWord As Boolean, bSearchDown As Boolean)
+        Dim iFoundAt As Integer = 0
+        'Input string, Match case check, Search down radio button
+        While iFoundAt <> -1
+            If bMatchCase = True Then
+                If bWholeWord Then
+                    If bSearchDown Then
+                        iFoundAt = Richtextbox1.Find(sSearchText, iFoundAt, RichTextBoxFinds.MatchCase Or RichTextBoxFinds.WholeWord)
+                    Else
+                        iFoundAt = Richtextbox1.Find(sSearchText, iFoundAt, RichTextBoxFinds.MatchCase Or RichTextBoxFinds.WholeWord)
+                    End If
+                Else
+                    If bSearchDown Then
+                        iFoundAt = Richtextbox1.Find(sSearchText, iFoundAt, RichTextBoxFinds.MatchCase)
+                    Else
+                        iFoundAt = Richtextbox1.Find(sSearchText, iFoundAt, RichTextBoxFinds.MatchCase Or RichTextBoxFinds.Reverse)
+                    End If
+                End If
+            Else
+                If bWholeWord Then
+                    If bSearchDown Then
+                        iFoundAt = Richtextbox1.Find(sSearchText, iFoundAt, RichTextBoxFinds.WholeWord)
+                    Else
+                        iFoundAt = Richtextbox1.Find(sSearchText, iFoundAt, RichTextBoxFinds.WholeWord Or RichTextBoxFinds.Reverse)
+                    End If
+                Else
+                    If bSearchDown Then
+                        iFoundAt = Richtextbox1.Find(sSearchText, iFoundAt, RichTextBoxFinds.None)
+                    Else
+                        iFoundAt = Richtextbox1.Find(sSearchText, iFoundAt, RichTextBoxFinds.Reverse)
+                    End If
+                End If
+            End If
+            If iFoundAt <> -1 Then
+                ' change the background color of selected string
+                Richtextbox1.SelectionBackColor = Color.Orange
+                ' Restarting one past the match start also finds overlapping occurrences.
+                iFoundAt = iFoundAt + 1
+            End If
+        End While
+        ' Deselecting keeps the last match from staying selected.
+        Richtextbox1.DeselectAll()
+    End Sub
+#End Region
+
+    Public Function GetWordUnderMouse(ByRef Rtf As RichTextBox, X As Integer, Y As Integer) As String
+        'Extract the word below the mouse
+        On Error Resume Next
+        Dim i As Integer, lsChr As String, end_space As Integer, start_space As Integer, first_space As Integer, first_star As Integer, last_star As Integer
+        Dim last_space As Integer, lnStart As Integer, pointTest As Point, pointTest2 As Point, lsResult As String, rtbtext As String, lnTextLength As Integer
+
+        lsResult = vbNullString
+        pointTest = New Point(X, Y)
+        With Rtf
+            lnTextLength = Len(.Text)
+            pointTest2 = New Point(X + 20, Y + 20)
+            rtbtext = .Text
+            lnStart = .GetCharIndexFromPosition(pointTest)
+
+            ' An index of 0, a pointer over the first character, returns an empty string.
+            If lnStart > 0 Then
+                For i = lnStart To 1 Step -1
+                    lsChr = Mid(rtbtext, i, 1)
+                    If i = 1 Then Exit For
+                    ' Only space, CR and LF end a word; tabs and punctuation stay part of it.
+                    If lsChr = " " Or lsChr = vbCr Or lsChr = vbLf Then
+                        start_space = i + 1
+                        Exit For
+                    End If
+                Next i
+
+                For i = lnStart To lnTextLength
+                    If i = lnTextLength Then Exit For
+                    lsChr = Mid(rtbtext, i, 1)
+                    If lsChr = " " Or lsChr = vbCr Or lsChr = vbLf Then
+                        end_space = i
+                        Exit For
+                    End If
+                Next i
+
+                If end_space >= start_space Then
+                    lsResult = Trim$(Mid(rtbtext, start_space, end_space - start_space))
+                End If
+            End If
+        End With
+
+        GetWordUnderMouse = lsResult
+    End Function
+End Module
