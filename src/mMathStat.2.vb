@@ -173,6 +173,63 @@ ContinueFromHere:
         Next j
     End Sub
 
+    '===================================================
+    ' Sorts List(Min..Max) in ascending order.
+    Public Sub QuickSortA(ByRef List As Object, ByVal Min As Long, ByVal Max As Long)
+        QuickSortAlong(List, Nothing, Nothing, Min, Max, False)
+    End Sub
+
+    ' Sorts List(Min..Max) in ascending order and moves List2 in step.
+    Public Sub QuickSort2ArrayA(ByRef List As Object, ByRef List2 As Object, ByVal Min As Long, ByVal Max As Long)
+        QuickSortAlong(List, List2, Nothing, Min, Max, False)
+    End Sub
+
+    ' Sorts List(Min..Max) in ascending order and moves List2 and List3 in step.
+    Public Sub QuickSort3ArrayA(ByRef List As Object, ByRef List2 As Object, ByRef List3 As Object, ByVal Min As Long, ByVal Max As Long)
+        QuickSortAlong(List, List2, List3, Min, Max, False)
+    End Sub
+
+    ' Sorts List(Min..Max) in descending order and moves List2 and List3 in step.
+    Public Sub QuickSort3ArrayD(ByRef List As Object, ByRef List2 As Object, ByRef List3 As Object, ByVal Min As Long, ByVal Max As Long)
+        QuickSortAlong(List, List2, List3, Min, Max, True)
+    End Sub
+
+    '===================================================
+    Private Sub QuickSortAlong(ByRef List As Object, ByRef List2 As Object, ByRef List3 As Object, ByVal Min As Long, ByVal Max As Long, ByVal bDescend As Boolean)
+        '> Hoare partition around the middle element; List2 and List3, where given, take every swap
+        '> that List takes. Min and Max are inclusive.
+        Dim Ascend As Long, Descend As Long, varPivot As Object
+
+        If Min >= Max Then Exit Sub
+        varPivot = List((Min + Max) \ 2)
+        Ascend = Min
+        Descend = Max
+        Do While Ascend <= Descend
+            If bDescend Then
+                Do While List(Ascend) > varPivot : Ascend = Ascend + 1 : Loop
+                Do While List(Descend) < varPivot : Descend = Descend - 1 : Loop
+            Else
+                Do While List(Ascend) < varPivot : Ascend = Ascend + 1 : Loop
+                Do While List(Descend) > varPivot : Descend = Descend - 1 : Loop
+            End If
+            If Ascend <= Descend Then
+                SwapItem(List, Ascend, Descend)
+                If List2 IsNot Nothing Then SwapItem(List2, Ascend, Descend)
+                If List3 IsNot Nothing Then SwapItem(List3, Ascend, Descend)
+                Ascend = Ascend + 1
+                Descend = Descend - 1
+            End If
+        Loop
+        QuickSortAlong(List, List2, List3, Min, Descend, bDescend)
+        QuickSortAlong(List, List2, List3, Ascend, Max, bDescend)
+    End Sub
+
+    Private Sub SwapItem(ByRef List As Object, ByVal i As Long, ByVal j As Long)
+        Dim varTemp As Object = List(i)
+        List(i) = List(j)
+        List(j) = varTemp
+    End Sub
+
     Public Function Median(ByRef NumArray() As Double, ByVal N As Integer) As Object
 
         ' N of 0 or 1 returns element 0 unsorted, so the array needs at least one element.

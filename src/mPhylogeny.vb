@@ -66,7 +66,7 @@ Module mPhylogeny
                                                 Case 44, 41 ' "," or ")"
                                                     Exit For
                                                 Case Else
-                                                    bA(j) = 32 'change XXX)0,: to XXX,: after X null branch length
+                                                    bA(k) = 32 'change XXX)0,: to XXX,: after X null branch length
                                             End Select
                                         Next k
                                         Exit For

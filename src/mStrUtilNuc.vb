@@ -7,6 +7,8 @@ Option Explicit On
 ''' The first base of a group is the most significant digit.
 ''' </summary>
 Module mStrUtilNuc
+    ' Byte codes of the bases A, C, G and T.
+    Public Const d65 As Byte = 65, d67 As Byte = 67, d71 As Byte = 71, d84 As Byte = 84
     ''' <summary>
     ''' Packs NucByte into OutByte, one byte per whole group of four, up to the last whole group
     ''' below iSeqLen. Each byte is first*64 + second*16 + third*4 + fourth, using the digit values
