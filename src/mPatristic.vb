@@ -13,7 +13,7 @@ Module mPatristic
     ''' Builds the tip-to-tip patristic distances of one Newick tree. Only the strict lower triangle
     ''' of DistMat (i &gt; j) is filled; the diagonal and upper triangle stay 0.
     ''' </summary>
-    Public Function PatristicFromNHTree(ByVal sNHTree As String, ByVal lNumOTU As Integer, ByVal DistMat As Double(,) _
+    Public Function PatristicFromNHTree(ByVal sNHTree As String, ByVal lNumOTU As Integer, ByRef DistMat As Double(,) _
                                           , ByVal sErr As String, ByVal bReIndex As Boolean, Optional ByVal sSeqNameArray As Object = Nothing _
                                           , Optional ByVal ImpossiblyLargeDis As Double = 1000) As Boolean
         'Created on 07/18/2004
@@ -371,7 +371,7 @@ Module mPatristic
     ''' Same computation as PatristicFromNHTree, but for a tree that is already parsed. The node
     ''' count depends on whether the root has exactly two children.
     ''' </summary>
-    Public Function PatristicFromRootNode(ByVal RootNode As MyNode, ByVal lNumOTU As Integer, ByVal DistMat As Double(,) _
+    Public Function PatristicFromRootNode(ByVal RootNode As MyNode, ByVal lNumOTU As Integer, ByRef DistMat As Double(,) _
                                           , ByVal sErr As String, ByVal bReIndex As Boolean, Optional ByRef sSeqNameArray As Object = Nothing _
                                           , Optional ByVal ImpossiblyLargeDis As Double = 1000) As Boolean
         'Created on 07/18/2004

@@ -190,7 +190,7 @@ Module mPhylogeny
         sPAUPTreeU = UCase(sPAUPTree)
         i = InStr(sPAUPTreeU, "TRANSLATE")
         If i > 0 Then
-            i = InStr(i, sPAUPTreeU, sLineEnd) + 1
+            i = InStr(i, sPAUPTreeU, sLineEnd) + Len(sLineEnd)
             j = InStr(i, sPAUPTreeU, ";")
         End If
         k = InStr(sPAUPTreeU, "TREE ")

@@ -172,6 +172,23 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub Print_PreviewsMapPage()
+        ' The preview needs a printer: the cups-pdf queue of the README stands in for it.
+        Dim f = OpenedForm()
+        Dim drawn As Size = Size.Empty
+        AddHandler f.PrintDocument1.PrintPage, Sub(s, e) drawn = f.myMap.Size
+        Dim pagesShown As Boolean = False
+        Answer(Sub(frm)
+                   pagesShown = FindAll(frm).OfType(Of PrintPreviewControl).First.Document Is f.PrintDocument1
+                   frm.Close()
+               End Sub)
+        f.mnuFilePrint.PerformClick()
+        Assert.True(pagesShown)
+        Assert.Equal(f.myMap.Size, drawn)
+        f.Close()
+    End Sub
+
+    <Fact>
     Public Sub Copy_PutsMapImageOnClipboard()
         Dim f = OpenedForm()
         Answer(Press("OK"))
