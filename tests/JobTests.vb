@@ -105,7 +105,6 @@ Public Class JobTests
         f.BranchWidth3.PerformClick()
         Assert.Equal(3.0F, f.myMap.Overlays(1).Routes(0).Stroke.Width)
         Assert.Equal(Color.Red, f.myMap.Overlays(1).Routes(0).Stroke.Color)
-        Dim bmp = DirectCast(f.myMap.ToImage, Bitmap)
         f.Close()
     End Sub
 
