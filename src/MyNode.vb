@@ -56,29 +56,29 @@ Public Class MyNode
         Return Nothing
     End Function
 
-    Public Sub GetNumPair(ByVal NumPair As Long)
+    Public Sub GetNumPair(ByRef NumPair As Long)
         If Tip = True Then Exit Sub
 
-        If Children(1).Tip = True Then
-            If Children(2).Tip = True Then
+        If Children(0).Tip = True Then
+            If Children(1).Tip = True Then
                 NumPair += 1
-                If Children.Count = 3 Then Children(3).GetNumPair(NumPair)
+                If Children.Count = 3 Then Children(2).GetNumPair(NumPair)
             Else
                 If Children.Count = 3 Then NumPair += 1
-                Children(2).GetNumPair(NumPair)
-            End If
-        ElseIf Children(2).Tip = True Then
-            If Children.Count = 3 Then
-                If Children(3).Tip = True Then
-                    NumPair += 1
-                    Children(1).GetNumPair(NumPair)
-                End If
-            Else
                 Children(1).GetNumPair(NumPair)
             End If
+        ElseIf Children(1).Tip = True Then
+            If Children.Count = 3 Then
+                If Children(2).Tip = True Then
+                    NumPair += 1
+                    Children(0).GetNumPair(NumPair)
+                End If
+            Else
+                Children(0).GetNumPair(NumPair)
+            End If
         Else
+            Children(0).GetNumPair(NumPair)
             Children(1).GetNumPair(NumPair)
-            Children(2).GetNumPair(NumPair)
         End If
     End Sub
 
@@ -108,9 +108,9 @@ Public Class MyNode
             For Each MyChild In Children
                 MyChild.ScaleBranch(SoftR)
             Next
-            ' Children are scaled first, so this reads already-scaled values; only Children(1) is
-            ' consulted, and the other children do not affect Dist2Tip.
-            Dist2Tip = Children(1).Dist2Tip + Children(1).BranchLen
+            ' Children are scaled first, so this reads already-scaled values; only the first child
+            ' is consulted, and the other children do not affect Dist2Tip.
+            Dist2Tip = Children(0).Dist2Tip + Children(0).BranchLen
         End If
         ' Tips exit above, so their BranchLen is never divided; every internal node, the root
         ' included, is. For example, SoftR 2 turns 0.8 into 0.4.

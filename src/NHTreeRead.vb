@@ -28,9 +28,9 @@ Module NHTreeRead
                 mSubTreeNode = Root.FindNodeParent(sRootOTUName)
                 ReRoot(mSubTreeNode)  '树根重定位到新分支(newly selected "tip")
                 Root = mSubTreeNode
-                While Root.Children.Item(1).Caption <> sRootOTUName
-                    mTempNode = Root.Children.Item(1) 'sub branch
-                    Root.Children.RemoveAt(1)
+                While Root.Children.Item(0).Caption <> sRootOTUName
+                    mTempNode = Root.Children.Item(0) 'sub branch
+                    Root.Children.RemoveAt(0)
                     Root.Children.Add(mTempNode)
                 End While
                 mTempNode = Nothing
@@ -54,15 +54,15 @@ Module NHTreeRead
                 mSubTreeNode = Root.FindNodeParent(sRootOTUName)
                 ReRoot(mSubTreeNode)
                 Root = mSubTreeNode
-                While Root.Children.Item(1).Caption <> sRootOTUName
-                    mTempNode = Root.Children.Item(1) 'sub branch
-                    Root.Children.RemoveAt(1)
+                While Root.Children.Item(0).Caption <> sRootOTUName
+                    mTempNode = Root.Children.Item(0) 'sub branch
+                    Root.Children.RemoveAt(0)
                     Root.Children.Add(mTempNode)
                 End While
-                RootNode = Root
                 mTempNode = Nothing
                 mSubTreeNode = Nothing
             End If
+            RootNode = Root
             Return True
         Else
             Return False
@@ -88,9 +88,9 @@ Module NHTreeRead
             mSubTreeNode = Root.FindNodeParent(sRootOTUName)
             ReRoot(mSubTreeNode) '树根重定位到新分支(newly selected "tip")
             Root = mSubTreeNode
-            While Root.Children.Item(1).Caption <> sRootOTUName
-                mTempNode = Root.Children.Item(1) 'sub branch
-                Root.Children.RemoveAt(1)
+            While Root.Children.Item(0).Caption <> sRootOTUName
+                mTempNode = Root.Children.Item(0) 'sub branch
+                Root.Children.RemoveAt(0)
                 Root.Children.Add(mTempNode)
             End While
             ' Output is appended to ReRootedNHTree and added to SumBranchLen, so both should start
@@ -127,7 +127,7 @@ Module NHTreeRead
         NewRoot.Parent.BranchLen = NewRoot.BranchLen
         NewRoot.Parent.BootstrapVal = NewRoot.BootstrapVal
         Dim i As Integer
-        For i = 1 To NewRoot.Parent.Children.Count
+        For i = 0 To NewRoot.Parent.Children.Count - 1
             If NewRoot.Parent.Children.Item(i) Is NewRoot Then
                 NewRoot.Parent.Children.RemoveAt(i)
                 Exit For
@@ -384,6 +384,7 @@ Module NHTreeRead
                     StartAt = i
                 Else '没有标值，设置默认值
                     TipOrder = mDefaultBranchLen
+                    Bootstrap = 0
                 End If
                 '以前的枝的枝长
                 SelectedNode = Root.FindNodeIndex(RootIndex)
@@ -400,7 +401,7 @@ Module NHTreeRead
                             System.Buffer.BlockCopy(DNDTreeByte, i - k, VTemp, 0, k)
                             OTUName(NumOTU) = Encoding.Default.GetString(VTemp) '枝的名字，(*bootstrap value)?
                             k = 0
-                            For j = i + 2 To EndAt
+                            For j = i + 1 To EndAt
                                 If DNDTreeByte(j) = 44 Then '","
                                     Exit For
                                 End If
@@ -495,6 +496,7 @@ Module NHTreeRead
                     StartAt = i
                 Else '没有标值，设置默认值
                     TipOrder = mDefaultBranchLen
+                    Bootstrap = 0
                 End If
                 '以前的枝的枝长
                 SelectedNode = Root.FindNodeIndex(RootIndex)
@@ -511,7 +513,7 @@ Module NHTreeRead
                             System.Buffer.BlockCopy(DNDTreeByte, i - k, VTemp, 0, k)
                             OTUName(NumOTU) = Encoding.Default.GetString(VTemp) '枝的名字，(*bootstrap value)?
                             k = 0
-                            For j = i + 2 To EndAt
+                            For j = i + 1 To EndAt
                                 If DNDTreeByte(j) = 44 Then '","
                                     Exit For
                                 End If
@@ -790,9 +792,10 @@ Module NHTreeRead
         TreeOut += ")"
     End Sub
     ''' <summary>
-    ''' The root is expected to hold exactly three children, counted from 1. This writes, one per
-    ''' line, the three trees that join two of them under a new node: (C,(A,B)), ((A,C),B) and
-    ''' ((B,C),A). Root ends with no children, and SumBranchLen totals all three trees.
+    ''' The root is expected to hold exactly three children. This writes, one per line, the three
+    ''' trees that join two of them under a new node: (C,(A,B)), ((A,C),B) and ((B,C),A). Root ends
+    ''' with no children, and SumBranchLen totals all three trees. A tree that can't be read gives
+    ''' no trees.
     ''' </summary>
     Public Sub RootTree(ByRef sNHTree As String, ByRef sOTUname() As String, ByVal NumOTU As Integer, ByRef sOut3Tree As String)
         '三棵含所有deep-earlier branch的二叉树，最后面是最近的
@@ -806,24 +809,25 @@ Module NHTreeRead
         For i = 0 To NumOTU - 1
             OTUName(i) = sOTUname(i)
         Next
-        MakeTree(sNHTree, sError)
+        sOut3Tree = ""
+        If Not MakeTree(sNHTree, sError) Then Exit Sub
         For i = 2 To 0 Step -1
-            mOutThreeTree(i) = Root.Children(i + 1) 'sub branch
+            mOutThreeTree(i) = Root.Children(i) 'sub branch
         Next i
-        ' Position 2 goes before position 1 because removing 1 first would shift the rest down.
+        ' Position 1 goes before position 0 because removing 0 first would shift the rest down.
         ' Root is left holding only the third subtree, so the first tree written is (C,(A,B)) for
         ' subtrees A, B, C.
-        Root.Children.RemoveAt(2)
         Root.Children.RemoveAt(1)
+        Root.Children.RemoveAt(0)
         mSubTreeNode2.Children.Add(mOutThreeTree(0))
         mSubTreeNode2.Children.Add(mOutThreeTree(1))
         Root.Children.Add(mSubTreeNode2)
         OutTreeBranchlen(Root, mNHSubTree, SumBranchLen)
         sOut3Tree = mNHSubTree + ";" + Environment.NewLine
-        mSubTreeNode2.Children.RemoveAt(2)
         mSubTreeNode2.Children.RemoveAt(1)
-        Root.Children.RemoveAt(2)
+        mSubTreeNode2.Children.RemoveAt(0)
         Root.Children.RemoveAt(1)
+        Root.Children.RemoveAt(0)
         mSubTreeNode2.Children.Add(mOutThreeTree(0))
         mSubTreeNode2.Children.Add(mOutThreeTree(2))
         Root.Children.Add(mSubTreeNode2)
@@ -831,10 +835,10 @@ Module NHTreeRead
         mNHSubTree = ""
         OutTreeBranchlen(Root, mNHSubTree, SumBranchLen)
         sOut3Tree += mNHSubTree + ";" + Environment.NewLine
-        mSubTreeNode2.Children.RemoveAt(2)
         mSubTreeNode2.Children.RemoveAt(1)
-        Root.Children.RemoveAt(2)
+        mSubTreeNode2.Children.RemoveAt(0)
         Root.Children.RemoveAt(1)
+        Root.Children.RemoveAt(0)
         mSubTreeNode2.Children.Add(mOutThreeTree(1))
         mSubTreeNode2.Children.Add(mOutThreeTree(2))
         Root.Children.Add(mSubTreeNode2)
@@ -842,10 +846,10 @@ Module NHTreeRead
         mNHSubTree = ""
         OutTreeBranchlen(Root, mNHSubTree, SumBranchLen)
         sOut3Tree += mNHSubTree + ";" + Environment.NewLine
-        mSubTreeNode2.Children.RemoveAt(2)
         mSubTreeNode2.Children.RemoveAt(1)
-        Root.Children.RemoveAt(2)
+        mSubTreeNode2.Children.RemoveAt(0)
         Root.Children.RemoveAt(1)
+        Root.Children.RemoveAt(0)
         mSubTreeNode2 = Nothing
         mSubTreeNode = Nothing
         For i = 0 To 2
@@ -979,8 +983,8 @@ Module NHTreeRead
     '定向标记为根，其它分支向外延伸，最后跟节点(root)的分枝最多
     Public Sub ReRoot(ByRef RootParent As MyNode)
         ' This works like ReRootNode, but only the branch length moves with each flipped edge.
-        ' Parent is cleared at every level, so the new root ends with none. j counts from 1 to
-        ' match RemoveAt.
+        ' Parent is cleared at every level, so the new root ends with none. j is the child's
+        ' position, counted from 0 as RemoveAt takes it.
         Dim j As Integer
         If RootParent.Parent Is Nothing Then Exit Sub
         ReRoot(RootParent.Parent) '进入到外层循环
@@ -989,11 +993,11 @@ Module NHTreeRead
         dTemp = RootParent.BranchLen
         RootParent.Parent.BranchLen = dTemp
         For Each Temp In RootParent.Parent.Children  '找到已经移除的分枝的节点
-            j = j + 1
             If Temp Is RootParent Then
                 RootParent.Parent.Children.RemoveAt(j)
                 Exit For
             End If
+            j = j + 1
         Next Temp
         RootParent.Parent.Parent = RootParent
         RootParent.Children.Add(RootParent.Parent)
@@ -1113,14 +1117,14 @@ Module NHTreeRead
         Dim i As Integer
         Dim sNexus As String
         GetOTUFromTreeStr(sDndTree, strOTUName, NumOTU, IsRooted)
-        sNexus = "NEXUS" & Environment.NewLine & "begin trees;" & Environment.NewLine & "  translate" & Environment.NewLine
+        sNexus = "#NEXUS" & Environment.NewLine & "begin trees;" & Environment.NewLine & "  translate" & Environment.NewLine
         ' Names are numbered from 0. The loop leaves i at NumOTU - 1, so the last entry ends with
         ' ";": A, B, C give "0 A,", "1 B,", "2 C;".
         For i = 0 To NumOTU - 2
             sNexus = sNexus & i & " " & strOTUName(i) & "," & Environment.NewLine
         Next i
         sNexus = sNexus & i & " " & strOTUName(i) & ";" & Environment.NewLine '纯数字编码
-        OTUNameInTreeBothToShort(1, sDndTree, strOTUName, NumOTU, True, "XZ")
+        OTUNameInTreeBothToShort(1, sDndTree, strOTUName, NumOTU, True, "")
         ' Only the text up to and including the first ";" goes into the tree line.
         sNexus = sNexus + "tree No_001 = " + Left(sDndTree, InStr(sDndTree, ";")) & Environment.NewLine + "end;"
         DND2Nexus = sNexus + Environment.NewLine
@@ -1192,7 +1196,7 @@ Module NHTreeRead
                     RootedTreeDist2Tip(Node)
                 End If
             Next Node
-            oNode.Dist2Tip = oNode.Children.Item(1).Dist2Tip + oNode.Children.Item(1).BranchLen
+            oNode.Dist2Tip = oNode.Children.Item(0).Dist2Tip + oNode.Children.Item(0).BranchLen
         End If
     End Sub
     '根据时间打断有根基因树，计算到任一node的距离Dist2Tip只适合有根基因树
@@ -1227,16 +1231,16 @@ Module NHTreeRead
         Dim mSumBranchLen As Double
         If ReadNHTree(sRootedNHTree, Root, 0, sError) Then
             mOutTree = ""
-            If Root.Children.Item(1).Tip Then '固定模式，留最合理的基因
-                mAncestorNode = Root.Children.Item(1)
-                Root.Children.Item(2).Children.Add(mAncestorNode)
-                mAncestorNode.Parent = Root.Children.Item(2)
-                Root = Root.Children.Item(2)
-            Else '不同的根到同一颗树
-                mAncestorNode = Root.Children.Item(2)
+            If Root.Children.Item(0).Tip Then '固定模式，留最合理的基因
+                mAncestorNode = Root.Children.Item(0)
                 Root.Children.Item(1).Children.Add(mAncestorNode)
                 mAncestorNode.Parent = Root.Children.Item(1)
                 Root = Root.Children.Item(1)
+            Else '不同的根到同一颗树
+                mAncestorNode = Root.Children.Item(1)
+                Root.Children.Item(0).Children.Add(mAncestorNode)
+                mAncestorNode.Parent = Root.Children.Item(0)
+                Root = Root.Children.Item(0)
             End If
             If bNoBranch Then
                 OutTreeNoBranchLen(Root, mOutTree)
@@ -1246,7 +1250,7 @@ Module NHTreeRead
             mOutTree += ";"
             UnRoot = mOutTree
         Else
-            Return False
+            Return ""
         End If
     End Function
 

@@ -14,7 +14,7 @@ Module mPatristic
     ''' of DistMat (i &gt; j) is filled; the diagonal and upper triangle stay 0.
     ''' </summary>
     Public Function PatristicFromNHTree(ByVal sNHTree As String, ByVal lNumOTU As Integer, ByRef DistMat As Double(,) _
-                                          , ByVal sErr As String, ByVal bReIndex As Boolean, Optional ByVal sSeqNameArray As Object = Nothing _
+                                          , ByRef sErr As String, ByVal bReIndex As Boolean, Optional ByVal sSeqNameArray As Object = Nothing _
                                           , Optional ByVal ImpossiblyLargeDis As Double = 1000) As Boolean
         'Created on 07/18/2004
         'Last modified on 08/18/2008
@@ -208,8 +208,12 @@ Module mPatristic
         treeRoot = New MyNode
         ReDim sOTUName(-1)
         ' Text before the first "(" and after the last ";" is dropped, so surrounding text does
-        ' not become an extra tree.
+        ' not become an extra tree. Text without "(" holds no tree.
         i = InStr(sNHTreeMult, "(")
+        If i = 0 Then
+            sErr = "No tree found" & vbCrLf
+            Exit Function
+        End If
         sNHTreeMult = Mid(sNHTreeMult, i)
         i = InStrRev(sNHTreeMult, ";")
         sNHTreeMult = Left(sNHTreeMult, i)
@@ -372,7 +376,7 @@ Module mPatristic
     ''' count depends on whether the root has exactly two children.
     ''' </summary>
     Public Function PatristicFromRootNode(ByVal RootNode As MyNode, ByVal lNumOTU As Integer, ByRef DistMat As Double(,) _
-                                          , ByVal sErr As String, ByVal bReIndex As Boolean, Optional ByRef sSeqNameArray As Object = Nothing _
+                                          , ByRef sErr As String, ByVal bReIndex As Boolean, Optional ByRef sSeqNameArray As Object = Nothing _
                                           , Optional ByVal ImpossiblyLargeDis As Double = 1000) As Boolean
         'Created on 07/18/2004
         'Last modified on 08/18/2008

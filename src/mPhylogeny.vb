@@ -5,13 +5,12 @@ Module mPhylogeny
     ''' array the same way. With b0Based False, index 2 becomes "XZ3:" in the tree and "XZ3" in the
     ''' array; with True it is "XZ2" in both.
     ''' </summary>
-    Public Sub OTUNameInTreeBothToShort(lNumTree As Integer, sInTree As String, sOTUname() As String, lNumOTU As Integer, b0Based As Boolean, Optional SpPrefix As String = "XZ")
+    Public Sub OTUNameInTreeBothToShort(lNumTree As Integer, ByRef sInTree As String, sOTUname() As String, lNumOTU As Integer, b0Based As Boolean, Optional SpPrefix As String = "XZ")
         Dim i As Integer
         Dim lOri(lNumOTU - 1) As Integer, lLen(lNumOTU - 1) As Integer
         Dim sOTUNameDummy() As String
-        ' This copies the array reference, not the elements, so any reordering the sort makes is
-        ' also seen through sOTUname.
-        sOTUNameDummy = sOTUname
+        ' The sort reorders this copy, so sOTUname keeps each name at its original index.
+        sOTUNameDummy = sOTUname.Clone
         For i = 0 To lNumOTU - 1
             lOri(i) = i
             lLen(i) = Len(sOTUname(i))
@@ -103,10 +102,13 @@ Module mPhylogeny
                 sErr = "A valid tree should end with a "";"". Make sure that you have a valid tree in the clipboard (e.g., paste it in a word-processing document)."
                 Return False
             Else
-                ' Only the first tree survives. Text with no "(" makes Mid get start 0, which
-                ' raises an ArgumentException.
+                ' Only the first tree survives. Text with no "(" before the ";" holds no tree.
                 sTreeDecorated = Left(sTreeDecorated, j)
                 j = InStr(sTreeDecorated, "(")
+                If j = 0 Then
+                    sErr = "A valid tree should start with a ""("". Make sure that you have a valid tree in the clipboard (e.g., paste it in a word-processing document)."
+                    Return False
+                End If
                 sTreeDecorated = Mid(sTreeDecorated, j)
                 sTreeDecorated = Replace(sTreeDecorated, vbTab, "")
                 sTreeDecorated = Replace(sTreeDecorated, " ", "")
@@ -149,7 +151,7 @@ Module mPhylogeny
                                     j = InStr(i, sTreeDecorated, ")") + 1
                                 End If
                                 i = InStr(j, sTreeDecorated, ":")
-                            Loop While i >= j
+                            Loop While i >= j And j > 1
                             bNoBranch = False
                             bytTreeType = 2 'support value
                         Else
@@ -162,7 +164,7 @@ Module mPhylogeny
                                 End If
                                 j = InStr(i + 5, sTreeDecorated, ")") + 1
                                 i = InStr(j, sTreeDecorated, ":")
-                            Loop While i >= j
+                            Loop While i >= j And j > 1
                             bNoBranch = False
                             bytTreeType = 0
                         End If

@@ -48,6 +48,7 @@ Module mPlotTree
     Dim mScaleFactor As Single = 1
     ''' <summary>
     ''' Fills only one table: mMapMarker when bCustom is True, otherwise GMarkerType.
+    ''' mMarkerInitialized marks only GMarkerType, so every custom plot fills mMapMarker.
     ''' </summary>
     Private Sub InitializeMarkerType(ByVal bCustom As Boolean)
         If bCustom Then
@@ -376,7 +377,7 @@ Module mPlotTree
         Dim CaptionStr As String = ""
 
         ' Must run before the marker loop, which reads the tables by index.
-        If mMarkerInitialized = False Then InitializeMarkerType(bCustomMarker)
+        If mMarkerInitialized = False Or bCustomMarker Then InitializeMarkerType(bCustomMarker)
 
         'Populate geo data dictionary
         mDictGeo = New Dictionary(Of String, structGeo)
@@ -470,7 +471,7 @@ Module mPlotTree
         ' Stored module-wide, so it also applies to later PlotLANBENO calls.
         mRaiseVal = RaiseVal
 
-        If mMarkerInitialized = False Then InitializeMarkerType(bCustomMarker)
+        If mMarkerInitialized = False Or bCustomMarker Then InitializeMarkerType(bCustomMarker)
 
         'Populate geo data dictionary
         mDictGeo = New Dictionary(Of String, structGeo)
@@ -599,7 +600,7 @@ Module mPlotTree
         Dim CaptionStr As String = ""
         ' Stored module-wide and read during the recursion below.
         mScaleFactor = ScaleFactor
-        If mMarkerInitialized = False Then InitializeMarkerType(bCustomMarker)
+        If mMarkerInitialized = False Or bCustomMarker Then InitializeMarkerType(bCustomMarker)
 
         'Populate geo data dictionary
         mDictGeo = New Dictionary(Of String, structGeo)
