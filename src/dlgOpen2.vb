@@ -10,8 +10,7 @@ Public Class dlgOpen2
         ' successful run; Cancel and closing the window never set it.
         mDone = False
         ShowDialog()
-        ' Success comes only from mDone; the dialog result is set to OK even when the checks below
-        ' stop early.
+        ' Success comes only from mDone; the dialog stays open while the checks below stop early.
         If mDone = True Then
             ' On failure the ByRef arguments are left as the caller passed them.
             sTreeFile = mTreeFile
@@ -23,7 +22,6 @@ Public Class dlgOpen2
     End Function
 
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
-        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         If Not chkNameMatch.Checked Then
             If MsgBox("Have you checked that the OTU names in the tree file perfectly match those in the Geo data file?", MsgBoxStyle.YesNo) = MsgBoxResult.No Then
                 Exit Sub
@@ -46,6 +44,7 @@ Public Class dlgOpen2
 
         mDone = True
 
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Close()
     End Sub
 

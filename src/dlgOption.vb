@@ -7,13 +7,16 @@ Public Class dlgOption
     Private mDone As Boolean = False
 
     ''' <summary>
-    ''' Shows the dialog modally. Returns True and writes bDragMouseButtonLeft only when OK passed
-    ''' validation; on cancel or close the argument keeps its value.
+    ''' Shows the dialog modally, its drag button set from bDragMouseButtonLeft. Returns True and
+    ''' writes bDragMouseButtonLeft only when OK passed validation; on cancel or close the argument
+    ''' keeps its value.
     ''' </summary>
     Public Function SetOptions(ByRef bDragMouseButtonLeft As Boolean) As Boolean
 
         ' Reset so that an OK from an earlier showing of this same instance does not count.
         mDone = False
+        If bDragMouseButtonLeft Then rbLeftMouseButton.Checked = True Else rbRightMouseButton.Checked = True
+        mDragMouseButtonLeft = bDragMouseButtonLeft
 
         ShowDialog()
 
@@ -28,19 +31,20 @@ Public Class dlgOption
     Private Sub OK_Button_Click(sender As System.Object, e As System.EventArgs) Handles OK_Button.Click
 
 
-        mLANBENO.sOpenDir = txtInDir.Text
-        If Not IO.Directory.Exists(mLANBENO.sOpenDir) Then
-            MsgBox("The specified input directory: " & mLANBENO.sOpenDir & " does not exist.")
+        If Not IO.Directory.Exists(txtInDir.Text) Then
+            MsgBox("The specified input directory: " & txtInDir.Text & " does not exist.")
             txtInDir.Focus()
             Exit Sub
         End If
 
-        mLANBENO.sSaveDir = txtOutDir.Text
-        If Not IO.Directory.Exists(mLANBENO.sSaveDir) Then
-            MsgBox("The specified output directory: " & mLANBENO.sSaveDir & " does not exist.")
+        If Not IO.Directory.Exists(txtOutDir.Text) Then
+            MsgBox("The specified output directory: " & txtOutDir.Text & " does not exist.")
             txtOutDir.Focus()
             Exit Sub
         End If
+        ' The folders are taken only once both exist.
+        mLANBENO.sOpenDir = txtInDir.Text
+        mLANBENO.sSaveDir = txtOutDir.Text
 
         Dim s As String
         ' Reached only once both folders exist. The file is rewritten whole with just the two
@@ -87,7 +91,7 @@ Public Class dlgOption
             If IO.Directory.Exists(txtOutDir.Text) Then
                 .SelectedPath = txtOutDir.Text
             Else
-                .SelectedPath = mLANBENO.sOpenDir
+                .SelectedPath = mLANBENO.sSaveDir
             End If
             .ShowNewFolderButton = True
             .Description = "Result directory"

@@ -256,6 +256,8 @@ Public Class frmLANBENO
     End Sub
 
     Private Sub mnuFilePrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFilePrint.Click
+        ' Removed first, so that each print draws the page once.
+        RemoveHandler PrintDocument1.PrintPage, AddressOf PrintDocument1_PrintPage
         AddHandler PrintDocument1.PrintPage, AddressOf PrintDocument1_PrintPage
         PrintPreviewDialog1.Document = PrintDocument1
         PrintPreviewDialog1.ShowDialog()
@@ -274,6 +276,7 @@ Public Class frmLANBENO
         bmp = myMap.ToImage
         destRect = New Rectangle(New Point(0, 0), bmp.Size())
         e.Graphics.DrawImage(bmp, destRect)
+        bmp.Dispose()
     End Sub
 
     Private Sub mnuFileSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFileSave.Click
@@ -288,6 +291,7 @@ Public Class frmLANBENO
         ' Save without a format does not follow the file extension; it uses the bitmap's own
         ' format or PNG.
         bmp.Save(sFileName)
+        bmp.Dispose()
     End Sub
 
     ''' <summary>
@@ -423,7 +427,7 @@ Public Class frmLANBENO
     End Sub
 
     Private Sub mnuToolsOptions_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuToolsOptions.Click
-        Dim bLeftButton As Boolean
+        Dim bLeftButton As Boolean = (myMap.DragButton = MouseButtons.Left)
         ' DragButton changes only when the dialog returns True.
         If dlgOption.SetOptions(bLeftButton) Then
             If bLeftButton Then

@@ -21,11 +21,15 @@ Module mConsole
         p.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
         p.StartInfo.CreateNoWindow = True
         p.Start()
-        ' Read before WaitForExit so a full pipe cannot stall the child. Uncaptured sOut and sErr
-        ' keep their passed-in values.
+        ' Read before WaitForExit so a full pipe cannot stall the child; stderr is read alongside
+        ' stdout, so neither pipe fills while the other is read. Uncaptured sOut and sErr keep
+        ' their passed-in values.
+        Dim tErr As Threading.Tasks.Task(Of String) = Nothing
+        If bGetStdErr = True Then tErr = p.StandardError.ReadToEndAsync
         If bGetStdOut = True Then sOut = p.StandardOutput.ReadToEnd
-        If bGetStdErr = True Then sErr = p.StandardError.ReadToEnd
+        If bGetStdErr = True Then sErr = tErr.Result
         p.WaitForExit()
+        p.Close()
         ' Always True; a failed start throws instead.
         Return True
     End Function

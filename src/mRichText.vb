@@ -12,9 +12,8 @@ Module mRichText
     Public Sub AppendTextRT(ByRef rtbBox As System.Windows.Forms.RichTextBox, sStr As String, Bold1Italic2 As Integer, Optional FontSize As Single = 0)
         Dim iOldLen As Integer
         iOldLen = rtbBox.TextLength
-        ' Assigning Text replaces the whole content as plain text, so formatting applied earlier
-        ' is lost.
-        rtbBox.Text = rtbBox.Text + sStr
+        ' AppendText keeps the formatting of the text already in the box.
+        rtbBox.AppendText(sStr)
         rtbBox.SelectionStart = iOldLen
         rtbBox.SelectionLength = sStr.Length
         If FontSize = 0 Then FontSize = rtbBox.Font.Size
@@ -28,11 +27,13 @@ Module mRichText
     End Sub
 
     ''' <summary>
-    ''' Only the first occurrence that Find returns is formatted.
+    ''' Only the first occurrence that Find returns is formatted; text that is not in the box
+    ''' changes nothing.
     ''' </summary>
     Public Sub HighlightTextRT(ByRef rtbBox As System.Windows.Forms.RichTextBox, sStr As String, Bold1Italic2 As Integer, Optional FontSize As Single = 0)
         Dim iStrPos As Integer
         iStrPos = rtbBox.Find(sStr)
+        If iStrPos = -1 Then Exit Sub
         rtbBox.SelectionStart = iStrPos
         rtbBox.SelectionLength = sStr.Length
         If FontSize = 0 Then FontSize = rtbBox.Font.Size
@@ -49,9 +50,9 @@ Module mRichText
         'This finds and hilights all words
 
         sRTBtext = rtbBox.Text
-        ' sStr goes into the pattern unescaped, so characters such as "." or "(" act as regex
-        ' syntax. Matches are whole words and ignore case.
-        Dim MyWord As Regex = New Regex("\b" + sStr + "\b", RegexOptions.IgnoreCase)
+        ' sStr is escaped, so characters such as "." or "(" match themselves. A match is not glued
+        ' to a word character on either side, and case is ignored.
+        Dim MyWord As Regex = New Regex("(?<!\w)" + Regex.Escape(sStr) + "(?!\w)", RegexOptions.IgnoreCase)
         Dim match As MatchCollection = MyWord.Matches(sRTBtext)
         Dim m As Match
 
@@ -110,10 +111,12 @@ Module mRichText
     End Sub
     ''' <summary>
     ''' Colours every match orange rather than moving to the next one. Find selects each match, and
-    ''' SelectionBackColor acts on that selection.
+    ''' SelectionBackColor acts on that selection. Upward, each search ends before the end of the
+    ''' match found last.
     ''' </summary>
     Public Sub FindNextInRTF(Richtextbox1 As System.Windows.Forms.RichTextBox, sSearchText As String, bMatchCase As Boolean, bWholeWord As Boolean, bSearchDown As Boolean)
         Dim iFoundAt As Integer = 0
+        Dim iEnd As Integer = Richtextbox1.TextLength
         'Input string, Match case check, Search down radio button
         While iFoundAt <> -1
             If bMatchCase = True Then
@@ -121,13 +124,13 @@ Module mRichText
                     If bSearchDown Then
                         iFoundAt = Richtextbox1.Find(sSearchText, iFoundAt, RichTextBoxFinds.MatchCase Or RichTextBoxFinds.WholeWord)
                     Else
-                        iFoundAt = Richtextbox1.Find(sSearchText, iFoundAt, RichTextBoxFinds.MatchCase Or RichTextBoxFinds.WholeWord)
+                        iFoundAt = Richtextbox1.Find(sSearchText, 0, iEnd, RichTextBoxFinds.MatchCase Or RichTextBoxFinds.WholeWord Or RichTextBoxFinds.Reverse)
                     End If
                 Else
                     If bSearchDown Then
                         iFoundAt = Richtextbox1.Find(sSearchText, iFoundAt, RichTextBoxFinds.MatchCase)
                     Else
-                        iFoundAt = Richtextbox1.Find(sSearchText, iFoundAt, RichTextBoxFinds.MatchCase Or RichTextBoxFinds.Reverse)
+                        iFoundAt = Richtextbox1.Find(sSearchText, 0, iEnd, RichTextBoxFinds.MatchCase Or RichTextBoxFinds.Reverse)
                     End If
                 End If
             Else
@@ -135,20 +138,22 @@ Module mRichText
                     If bSearchDown Then
                         iFoundAt = Richtextbox1.Find(sSearchText, iFoundAt, RichTextBoxFinds.WholeWord)
                     Else
-                        iFoundAt = Richtextbox1.Find(sSearchText, iFoundAt, RichTextBoxFinds.WholeWord Or RichTextBoxFinds.Reverse)
+                        iFoundAt = Richtextbox1.Find(sSearchText, 0, iEnd, RichTextBoxFinds.WholeWord Or RichTextBoxFinds.Reverse)
                     End If
                 Else
                     If bSearchDown Then
                         iFoundAt = Richtextbox1.Find(sSearchText, iFoundAt, RichTextBoxFinds.None)
                     Else
-                        iFoundAt = Richtextbox1.Find(sSearchText, iFoundAt, RichTextBoxFinds.Reverse)
+                        iFoundAt = Richtextbox1.Find(sSearchText, 0, iEnd, RichTextBoxFinds.Reverse)
                     End If
                 End If
             End If
             If iFoundAt <> -1 Then
                 ' change the background color of selected string
                 Richtextbox1.SelectionBackColor = Color.Orange
-                ' Restarting one past the match start also finds overlapping occurrences.
+                ' Restarting one past the match start also finds overlapping occurrences, as does
+                ' ending an upward search one short of the match's end.
+                iEnd = iFoundAt + sSearchText.Length - 1
                 iFoundAt = iFoundAt + 1
             End If
         End While
@@ -169,9 +174,12 @@ Module mRichText
             lnTextLength = Len(.Text)
             pointTest2 = New Point(X + 20, Y + 20)
             rtbtext = .Text
-            lnStart = .GetCharIndexFromPosition(pointTest)
+            ' Mid counts from 1, so the character under the pointer is at lnStart + 1. A word at
+            ' the start or the end of the text runs to that end.
+            lnStart = .GetCharIndexFromPosition(pointTest) + 1
+            start_space = 1
+            end_space = lnTextLength + 1
 
-            ' An index of 0, a pointer over the first character, returns an empty string.
             If lnStart > 0 Then
                 For i = lnStart To 1 Step -1
                     lsChr = Mid(rtbtext, i, 1)

@@ -10,27 +10,36 @@ Module mStrUtilNuc
     ' Byte codes of the bases A, C, G and T.
     Public Const d65 As Byte = 65, d67 As Byte = 67, d71 As Byte = 71, d84 As Byte = 84
     ''' <summary>
-    ''' Packs NucByte into OutByte, one byte per whole group of four, up to the last whole group
-    ''' below iSeqLen. Each byte is first*64 + second*16 + third*4 + fourth, using the digit values
-    ''' above. Example: the group d67, d71, d84, d65 has digits 1, 2, 3, 0 and packs to 64 + 32 + 12
-    ''' + 0 = 108. Returns False as soon as a read byte is not one of the four accepted values, and
-    ''' True otherwise. NucByte needs at least iSeqLen entries for the reads to stay in range.
+    ''' Packs NucByte into OutByte, one byte per group of four; a last group of one to three bases
+    ''' is filled up with d65, which UnpackNuc cuts off again by the true length. Each byte is
+    ''' first*64 + second*16 + third*4 + fourth, using the digit values above. Example: the group
+    ''' d67, d71, d84, d65 has digits 1, 2, 3, 0 and packs to 64 + 32 + 12 + 0 = 108. Returns False
+    ''' as soon as a read byte is not one of the four accepted values, and True otherwise. NucByte
+    ''' needs at least iSeqLen entries for the reads to stay in range.
     ''' </summary>
     Public Function PackNuc(ByVal NucByte() As Byte, ByVal iSeqLen As Integer, ByRef OutByte() As Byte) As Boolean
 
         Dim iPackedLen, iPosOri, iPosPacked As Integer
 
         ' OutByte is replaced by a new zero-filled array, so whatever the caller held in it is
-        ' gone whether packing succeeds or not. Integer division drops any remainder: iSeqLen 10
-        ' gives 10 \ 4 = 2 bytes. iSeqLen 0 gives an upper bound of -1, which is an empty array.
-        ReDim OutByte((iSeqLen \ 4) - 1)
+        ' gone whether packing succeeds or not. A part group takes a byte too: iSeqLen 10 gives
+        ' (10 + 3) \ 4 = 3 bytes. iSeqLen 0 gives an upper bound of -1, which is an empty array.
+        ReDim OutByte(((iSeqLen + 3) \ 4) - 1)
+        ' The copy that NucByte holds here is filled up to whole groups; the caller's array is not
+        ' changed.
+        If iSeqLen Mod 4 <> 0 Then
+            ReDim Preserve NucByte((OutByte.Length * 4) - 1)
+            For iPosOri = iSeqLen To UBound(NucByte)
+                NucByte(iPosOri) = d65
+            Next iPosOri
+        End If
 
         ' iPosPacked advances once per group, so at the top of each pass it equals iPosOri \ 4.
         iPosPacked = 0
-        ' The last start index is iSeqLen - 4, so only whole groups are read. With iSeqLen 10 the
-        ' loop visits 0 and 4, and positions 8 and 9 are never read or checked. With iSeqLen below
-        ' 4 the body never runs, and the function returns True with an empty OutByte.
-        For iPosOri = 0 To iSeqLen - 4 Step 4
+        ' With iSeqLen 10 the loop visits 0, 4 and 8, the last group being bases 8 and 9 and two
+        ' d65. With iSeqLen 0 the body never runs, and the function returns True with an empty
+        ' OutByte.
+        For iPosOri = 0 To iSeqLen - 1 Step 4
             ' The four nested Select blocks write out the base-4 expansion. This level picks the
             ' 64-code block, the second level the 16-code block within it, the third the 4-code
             ' block, and the fourth the exact code. Every level ends in Case Else, so a byte
@@ -1021,8 +1030,7 @@ Module mStrUtilNuc
             iPosPacked = iPosPacked + 1
         Next iPosOri
 
-        ' Reached only when every whole group read was valid. Trailing positions past the last
-        ' group were not inspected, so True says nothing about them.
+        ' Reached only when every base was valid.
         Return True
     End Function
 
@@ -2347,9 +2355,8 @@ Module mStrUtilNuc
         Next iPacked
 
         ' Sets the result to the real base count. Twelve unpacked entries with iTrueLen 10 keep
-        ' entries 0 to 9 and drop the last two. PackNuc emits bytes only for whole groups, so
-        ' getting back iTrueLen bases needs iPackedLen of at least (iTrueLen + 3) \ 4; for
-        ' example, 10 bases need 3 bytes. If iTrueLen is larger than iPackedLen * 4, Preserve
+        ' entries 0 to 9 and drop the last two. PackNuc gives (iTrueLen + 3) \ 4 bytes, so 10
+        ' bases come back from 3 bytes. If iTrueLen is larger than iPackedLen * 4, Preserve
         ' keeps every unpacked entry and the added entries are 0. iTrueLen 0 leaves an empty
         ' array.
         ReDim Preserve OriginalByte(iTrueLen - 1)
