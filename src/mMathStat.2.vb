@@ -8,17 +8,18 @@ Partial Module mMathStat
         'if total is zero, the we create prop using the total of the array
         '-----------------------------
         Dim i As Long
-        ' The passed total is overwritten here, so proportions always come from the array's own
-        ' sum; counts 2, 3, 5 give 0.2, 0.3, 0.5.
-        total = 0.0#
 
         For i = 0 To NumDat - 1
             Prop(i) = 0.0#
         Next i
 
-        For i = 0 To NumDat - 1
-            total = total + vArray(i)
-        Next i
+        ' Only a zero total is replaced by the array's own sum; counts 2, 3, 5 then give 0.2, 0.3,
+        ' 0.5.
+        If total = 0.0# Then
+            For i = 0 To NumDat - 1
+                total = total + vArray(i)
+            Next i
+        End If
 
         ' When the sum is zero or negative, Prop keeps the zeros set above.
         If total > 0 Then
@@ -46,7 +47,7 @@ Partial Module mMathStat
     End Sub
 
     '=============================================================================
-    Public Sub CheckDimension(ByVal ArrayName As Object, ByVal ArrayCount As Integer, ByVal NumRemain As Integer, ByVal ArraySizeIncre As Integer)
+    Public Sub CheckDimension(ByRef ArrayName As Object, ByVal ArrayCount As Integer, ByVal NumRemain As Integer, ByVal ArraySizeIncre As Integer)
 
         ' Growth happens only when fewer than NumRemain slots remain past ArrayCount.
         If ArrayCount + NumRemain > UBound(ArrayName) Then ReDim Preserve ArrayName(ArrayCount + ArraySizeIncre)
@@ -483,8 +484,8 @@ ContinueFromHere:
         Dim i As Short
         Dim Total As Object
 
-        ' Fewer than two cases give 0, even for one nonzero value.
-        If NumCase < 2 Then
+        ' No cases give 0.
+        If NumCase < 1 Then
             SS = 0
             Exit Function
         End If

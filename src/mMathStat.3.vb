@@ -227,7 +227,7 @@ Partial Module mMathStat
             dynOutProp(i) = dynOutFreq(i) / Size
         Next i
 
-        ReDim Preserve dynOutProp(NumItem2), dynOutIDArray(NumItem2)
+        ReDim Preserve dynOutProp(NumItem2), dynOutIDArray(NumItem2), dynOutFreq(NumItem2)
 
         NumItem2 = NumItem2 + 1
 
@@ -257,19 +257,21 @@ Partial Module mMathStat
         dblValWidth = (SortedArray(Nin - 1) - SortedArray(0)) / Nout
         dblValueBegin = SortedArray(0)
         dblValueEnd = SortedArray(0) + dblValWidth
+        ' A value at or past the bin's end moves on, over empty bins too, to the bin that holds it;
+        ' the largest value goes in the last of the Nout bins.
         For i = 0 To Nin - 1
-            If SortedArray(i) < dblValueEnd Then
-                dynOutFreqArray(intC) = dynOutFreqArray(intC) + 1
-            Else
+            While SortedArray(i) >= dblValueEnd And intC < Nout - 1
                 dynOutMidValArray(intC) = (dblValueBegin + dblValueEnd) / 2
                 dblValueBegin = dblValueEnd
                 dblValueEnd = dblValueBegin + dblValWidth
                 intC = intC + 1
-            End If
+            End While
+            dynOutFreqArray(intC) = dynOutFreqArray(intC) + 1
         Next
-        ' Nout comes back as the number of bins actually stepped through.
-        ReDim Preserve dynOutFreqArray(intC - 1), dynOutMidValArray(intC - 1)
-        Nout = intC
+        dynOutMidValArray(intC) = (dblValueBegin + dblValueEnd) / 2
+        ' Nout comes back as the number of bins up to the one of the largest value.
+        ReDim Preserve dynOutFreqArray(intC), dynOutMidValArray(intC)
+        Nout = intC + 1
     End Sub
 
     '***********************************************************************

@@ -246,9 +246,9 @@ Partial Module mMathStat
 
         InputEncoded = System.Text.Encoding.ASCII.GetBytes(InputStr) 'Gets the encoding for the ASCII alphabet
 
-        ' The loop bound uses the string length, which equals the byte count when every char
-        ' encodes to one byte.
-        For i = 0 To Len(InputStr) - 1 'Read each value in the array "InputEncoded"
+        ' The loop runs over the bytes, which are fewer than the chars when a surrogate pair
+        ' encodes to one "?".
+        For i = 0 To UBound(InputEncoded) 'Read each value in the array "InputEncoded"
             If InputEncoded(i) = SearchCh Then 'If the value of the array at element i is the same as SearchCh, then RetVal is increased by 1.
                 RetVal = RetVal + 1
             End If

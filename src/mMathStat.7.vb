@@ -311,9 +311,9 @@ Partial Module mMathStat
 
             dynULimitArray(i_Renamed) = GroupInterval * (i_Renamed + 1)
 
-            ' Counter carries on from bin to bin, relying on the sort order, and the Exit stops it
-            ' from reading past the last element.
-            While SortedStepDiff(Counter) <= dynULimitArray(i_Renamed)
+            ' Counter carries on from bin to bin, relying on the sort order; once every element is
+            ' counted, the later bins read nothing.
+            While Counter <= ArraySize - 1 AndAlso SortedStepDiff(Counter) <= dynULimitArray(i_Renamed)
                 dynFreqArray(i_Renamed) = dynFreqArray(i_Renamed) + 1
                 Counter = Counter + 1
                 If Counter > ArraySize - 1 Then Exit While

@@ -395,7 +395,7 @@ Partial Module mMathStat
                 'SQR(midvar/2*(1/ni+1/nj))
                 W = Math.Sqrt(MidVar / 2 * (1 / NArray(i) + 1 / NArray(j)))
                 'Difference between means.
-                Diff_Mean = MeanArray(i) - MeanArray(j)
+                Diff_Mean = MeanArray(j) - MeanArray(i)
                 'Difference between means scaled by W.
                 q = Diff_Mean / W
                 'Probability of getting this q.

@@ -5,7 +5,8 @@ Partial Module mMathStat
 
     ''' <summary>
     ''' Two correlations get a z test on Fisher z values; three or more get a chi-square
-    ''' heterogeneity test with NumR - 1 degrees of freedom.
+    ''' heterogeneity test with NumR - 1 degrees of freedom. CommonR is the correlation of the
+    ''' mean z, weighted by n - 3.
     ''' </summary>
     Public Sub HeterogeneityR(ByRef R As Double(), ByRef N As Integer(), ByVal NumR As Integer, _
                               ByVal bOneTail As Boolean, ByRef X2OrT As Double, ByRef DF As Integer, ByRef PX2OrT As Double, ByRef CommonR As Double)
@@ -25,6 +26,7 @@ Partial Module mMathStat
             ' The variance of each z is 1 / (n - 3), so every N must exceed 3.
             X2OrT = (ZArray(0) - ZArray(1)) / Sqrt(1 / (N(0) - 3) + 1 / (N(1) - 3))
             PX2OrT = NormDist(X2OrT, bOneTail)
+            Zbar = (ZRA(0) * ZArray(0) + ZRA(1) * ZArray(1)) / (ZRA(0) + ZRA(1))
         Else
             For i = 0 To NumR - 1
                 ZRA(i) = N(i) - 3
@@ -34,12 +36,14 @@ Partial Module mMathStat
             Next i
             ' Zbar is the mean of the z values weighted by n - 3.
             Zbar = zNum / sumNMinus3
+            X2OrT = 0
             For i = 0 To NumR - 1
                 X2OrT = X2OrT + ZRA(i) * (ZArray(i) - Zbar) ^ 2
             Next i
             DF = NumR - 1
             PX2OrT = 1 - ChiSqd(DF, X2OrT)
         End If
+        CommonR = Tanh(Zbar)
     End Sub
 
     Public Sub MannWhitney(ByRef XArray As Double(), ByRef YArray As Double(), ByVal NumX As Integer, _
@@ -183,8 +187,8 @@ Partial Module mMathStat
         varD = (SumFreq * sumDD - sumD ^ 2) / (SumFreq * (SumFreq - 1))
         SE = Sqrt(varD / SumFreq)
         tValue = meanD / SE
-        ' DF counts cases, not the weighted total.
-        DF = NumCase - 1
+        ' DF counts the weighted total, as the variance does.
+        DF = SumFreq - 1
         pValue = 2 * TArea(Abs(tValue), DF)
         If Not bOut Then
             ' When no report is wanted, ResultArray must hold at least four elements.
@@ -280,7 +284,8 @@ Partial Module mMathStat
         ' is the sum of squared deviations.
         Lambda = (Var1 / Var0) ^ (-N / 2) * Exp(0.5 * (1 / Var0 - 1 / Var1) * sumSquareDiff)
         X2 = 2 * Log(Lambda)
-        DF = N - 1
+        ' One parameter, the variance, is tested.
+        DF = 1
         P = 1 - ChiSqd(DF, X2)
     End Sub
 

@@ -197,7 +197,7 @@ Partial Module mMathStat
     End Function
 
     Function Correl2(ByRef NumArray1() As Double, ByRef NumArray2() As Double, _
-        ByVal LowInd As Long, ByVal HighInd As Long, ByVal ReturnSumX As Double) As Double
+        ByVal LowInd As Long, ByVal HighInd As Long, ByRef ReturnSumX As Double) As Double
         ' Object:   Return the Pearson linear corelatin coef. of NumArray1() vs. NumArray2()
         '           by the cross product formula using sum of X, Y, X^2, Y^2, XY.
         ' Input:    Two UniVar arrays, indices of stargtin and ending data point.
@@ -494,9 +494,9 @@ Partial Module mMathStat
 
             For i = 1 To NumVar - 1
                 For j = 0 To i - 1
-                    ' Off-diagonal entries divide the centred cross-products by NumCase. The
-                    ' diagonal below divides by NumCase - 1, as the note on this function says.
-                    OutCovMat(i, j) = CPMat(i, j) / NumCase
+                    ' Off-diagonal entries divide the centred cross-products by NumCase - 1, like
+                    ' the diagonal below, so all are sample covariances as the note says.
+                    OutCovMat(i, j) = CPMat(i, j) / (NumCase - 1)
                 Next
             Next
             For j = 0 To NumVar - 1
@@ -518,7 +518,7 @@ Partial Module mMathStat
 
             For i = 1 To NumCase - 1
                 For j = 0 To i - 1
-                    OutCovMat(i, j) = CPMat(i, j) / NumVar
+                    OutCovMat(i, j) = CPMat(i, j) / (NumVar - 1)
                 Next
             Next
             For i = 0 To NumCase - 1
@@ -585,7 +585,7 @@ Partial Module mMathStat
         ' Object:   Calculate the covariance relationship between 2 vars with missing values.
         ' Input:    DataMat, Datamat with vars in cols; MissingVal, the missing value.
         ' Output:   CovMat(,), the covariance for each pair of vars
-        Dim i As Integer, j As Integer, N As Integer
+        Dim i As Integer, j As Integer, N As Integer, NumActive As Integer
         Dim SumSq As Double, SumX As Double
 
         With ProgressBar1
@@ -612,13 +612,17 @@ Partial Module mMathStat
         For j = 0 To NumCol - 1
             SumSq = 0
             SumX = 0
+            NumActive = 0
             For i = 0 To NumRow - 1
-                SumSq = SumSq + DataMat(i, j) ^ 2
-                SumX = SumX + DataMat(i, j)
+                If DataMat(i, j) <> MissingVal Then
+                    SumSq = SumSq + DataMat(i, j) ^ 2
+                    SumX = SumX + DataMat(i, j)
+                    NumActive = NumActive + 1
+                End If
             Next
-            ' Sample variance over all NumRow rows: (n*Sum(x^2) - Sum(x)^2) / (n*(n-1)). Example:
-            ' x=1,2,3 gives (42-36)/6 = 1. NumRow must be at least 2.
-            CovMat(j, j) = (NumRow * SumSq - SumX ^ 2) / (NumRow * (NumRow - 1))
+            ' Sample variance over the rows without the missing value: (n*Sum(x^2) - Sum(x)^2) /
+            ' (n*(n-1)). Example: x=1,2,3 gives (42-36)/6 = 1. At least 2 such rows are needed.
+            CovMat(j, j) = (NumActive * SumSq - SumX ^ 2) / (NumActive * (NumActive - 1))
             ProgressBar1.Value = j
         Next
         ProgressBar1.Value = 0
@@ -626,7 +630,7 @@ Partial Module mMathStat
 
     Sub GetCovMatWithMissing2(ByRef DataMat(,) As Double, ByRef CovMat(,) As Double, ByVal NumRow As Integer, ByVal NumCol As Integer, ByVal MissingVal As Double)
         ' Object:   Calculate the covariance relationship between 2 vars with missing values.
-        Dim i As Integer, j As Integer
+        Dim i As Integer, j As Integer, NumActive As Integer
         Dim SumSq As Double, SumX As Double
 
         For i = 1 To NumCol - 1
@@ -638,11 +642,15 @@ Partial Module mMathStat
         For j = 0 To NumCol - 1
             SumSq = 0
             SumX = 0
+            NumActive = 0
             For i = 0 To NumRow - 1
-                SumSq = SumSq + DataMat(i, j) ^ 2
-                SumX = SumX + DataMat(i, j)
+                If DataMat(i, j) <> MissingVal Then
+                    SumSq = SumSq + DataMat(i, j) ^ 2
+                    SumX = SumX + DataMat(i, j)
+                    NumActive = NumActive + 1
+                End If
             Next
-            CovMat(j, j) = (NumRow * SumSq - SumX ^ 2) / (NumRow * (NumRow - 1))
+            CovMat(j, j) = (NumActive * SumSq - SumX ^ 2) / (NumActive * (NumActive - 1))
         Next
     End Sub
 
