@@ -136,6 +136,17 @@ Module mStatDescriptive
 
         Next lIndex1
 
+        ' The last group ends with the data, so it is stored here as the others are above.
+        N(NumClass) = lCountVal
+        Minimum(NumClass) = dTempMin
+        Maximum(NumClass) = dTempMax
+        If lCountVal > 1 Then
+            Moment(rTemp, lCountVal, Mean(NumClass), Std(NumClass), Skew(NumClass), Kurt(NumClass))
+        Else
+            Mean(NumClass) = rTemp(0)
+        End If
+        NumClass = NumClass + 1
+
         ' Trims each array to the NumClass slots counted so far. For example, NumClass = 3 keeps
         ' indexes 0 to 2.
         ReDim Preserve N(NumClass - 1)
@@ -786,9 +797,9 @@ Module mStatDescriptive
         Den = Nothing
         Num = Nothing
 
-        'Sum only over the diagonal and the lower
+        'Sum only over the lower triangle, without the diagonal
         For lIndex = 1 To lMatSize - 1
-            For lIndex2 = 0 To lIndex
+            For lIndex2 = 0 To lIndex - 1
                 Num = Num + XMat(lIndex, lIndex2) ^ 2
                 Den = Den + XMat(lIndex, lIndex2)
             Next lIndex2

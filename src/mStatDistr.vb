@@ -228,6 +228,10 @@ Module mStatDistr
                 MomentLM = False
                 Exit Function
             End If
+        Else
+            ' Three values or fewer give no skewness and kurtosis.
+            Skew = 0
+            Kurt = 0
         End If
         '
         MomentLM = True
@@ -1172,7 +1176,7 @@ IncGammaRatio_Err:
     '
     Public Sub DunnettQProb(Q As Double, DF As Integer, k As Integer, _
     ByRef QMat(,,) As Double, ByRef DFArray() As Integer, ByRef pArray() As Double, _
-    ByRef KArray() As Integer, NumDF As Integer, NumP As Integer, NumK As Integer)
+    ByRef KArray() As Integer, NumDF As Integer, NumP As Integer, NumK As Integer, ByRef P As Double)
     '//The function is to calculate the probability that the range of a set of k
     'observations from different treatments but with a common variation estimate
     'having v degrees of freedom.
@@ -1185,7 +1189,6 @@ IncGammaRatio_Err:
     ' Static keeps bMessage for the program's lifetime, so the k > 20 notice appears once.
     Dim a As Object
 
-    Dim P As Double
     Dim i, j, DFSmall, KSmall, KBig, DFBig As Integer
     Dim Find1, Find3 As Boolean
 
@@ -1242,7 +1245,7 @@ IncGammaRatio_Err:
         If Find1 Then
             If Find3 Then
                 For j = 0 To NumP - 1
-                    a(j) = QMat(DF - 2, j, k - 2)
+                    a(j) = QMat(Array.IndexOf(DFArray, DF), j, Array.IndexOf(KArray, k))
                 Next j
 
                 If Q > a(0) Then
@@ -1288,7 +1291,7 @@ IncGammaRatio_Err:
                 2.94, 3.28, 3.52, 3.7, 3.85, 3.97, 4.08, 4.17, 4.25, 4.39, 4.51, 4.61, 4.7, 4.78,
                 2.13, 2.41, 2.61, 2.76, 2.87, 2.97, 3.06, 3.13, 3.2, 3.31, 3.41, 3.49, 3.56, 3.62,
                 1.41, 1.65, 1.81, 1.94, 2.03, 2.12, 2.19, 2.25, 2.3, 2.39, 2.47, 2.53, 2.59, 2.64,
-                4.41, 4.08, 5.07, 5.28, 5.45, 5.59, 5.72, 5.82, 5.92, 6.08, 6.22, 6.34, 6.44, 6.53,
+                4.41, 4.8, 5.07, 5.28, 5.45, 5.59, 5.72, 5.82, 5.92, 6.08, 6.22, 6.34, 6.44, 6.53,
                 2.61, 2.88, 3.08, 3.22, 3.34, 3.44, 3.52, 3.59, 3.66, 3.77, 3.86, 3.94, 4.01, 4.07,
                 1.96, 2.2, 2.37, 2.5, 2.6, 2.68, 2.75, 2.82, 2.87, 2.97, 3.05, 3.11, 3.17, 3.22,
                 1.34, 1.56, 1.71, 1.82, 1.91, 1.98, 2.04, 2.1, 2.15, 2.23, 2.3, 2.35, 2.4, 2.45,
@@ -1621,7 +1624,7 @@ GetAlpha_exit:
         AlfaLow_05 = 0
         AlfaLow_09 = 0
         For I = 0 To NumGroup - 1
-            LnGammaAlpha_01 = N(I) * LnGamma(DistStepArray(I) + 1)
+            LnGammaAlpha_01 = LnGamma(DistStepArray(I) + 1)
             AlfaLow_01 = AlfaLow_01 + N(I) * (LnGamma(DistStepArray(I) + Const09) - LnGammaAlpha_01 + DistStepArray(I) * LnAlfa09)
             AlfaLow_05 = AlfaLow_05 + N(I) * (LnGamma(DistStepArray(I) + Const01) - LnGammaAlpha_01 + DistStepArray(I) * LnAlfa01)
             AlfaLow_09 = AlfaLow_09 + N(I) * (LnGamma(DistStepArray(I) + Const05) - LnGammaAlpha_01 + DistStepArray(I) * LnAlfa05)
@@ -2548,7 +2551,7 @@ GetAlphaGroupedData_exit:
             .Maximum = lNumExpt
         End With
         'Randomize timer to a new seed.
-        Randomize(Val(DateTime.Now))
+        Randomize()
 
         'Begin generating uniform variates.
         For lExptNum = 0 To lNumExpt - 1
@@ -2727,7 +2730,7 @@ GetAlphaGroupedData_exit:
                 Work(K) = 0
                 J = J + bigger
                 N1 = J + 2
-                L = 1 + J / 2
+                L = 1 + J \ 2
                 L1 = K
                 For I = 1 To L
                     L1 = L1 + 1 'Gives number of times to repeat
