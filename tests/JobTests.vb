@@ -56,6 +56,9 @@ Public Class JobTests
                             Press("OK")(msg)
                         End Sub)
         f.mnuFileOpen2.PerformClick()
+        Assert.Equal({"A", "B", "C"}, f.myMap.Overlays(0).Markers.Select(Function(m) m.ToolTipText))
+        ' The dialog stays open after the report, so the path can be put right.
+        f.myMap.Overlays.Clear()
         Answer(Sub(dlg)
                    Dim d = DirectCast(dlg, LANBENO.dlgOpen2)
                    d.txtTreeFile.Text = "/nonexistent.dnd" : d.chkNameMatch.Checked = True
@@ -63,7 +66,10 @@ Public Class JobTests
                End Sub, Sub(msg)
                             shown.Add(msg.GetType.Name)
                             Press("OK")(msg)
-                        End Sub)
+                        End Sub, Sub(dlg)
+                                     DirectCast(dlg, LANBENO.dlgOpen2).txtTreeFile.Text = sTree
+                                     Press("OK")(dlg)
+                                 End Sub, Press("OK"))
         f.mnuFileOpen2.PerformClick()
         Assert.Equal({"MessageBoxForm", "MessageBoxForm"}, shown)
         Assert.Equal({"A", "B", "C"}, f.myMap.Overlays(0).Markers.Select(Function(m) m.ToolTipText))
@@ -208,6 +214,11 @@ Public Class JobTests
         f.mnuToolsOptions.PerformClick()
         Assert.Equal("OpenDir=" & tmp & vbNewLine & "SaveDir=" & OutDir, File.ReadAllText(IniPath))
         Assert.Equal(MouseButtons.Left, f.myMap.DragButton)
+        ' A new dialog shows the button in use, and OK keeps it.
+        LANBENO.My.MyProject.Forms.dlgOption = Nothing
+        Answer(Press("OK"))
+        f.mnuToolsOptions.PerformClick()
+        Assert.Equal(MouseButtons.Left, f.myMap.DragButton)
         Dim shown As Boolean = False
         Answer(Sub(dlg)
                    Dim d = DirectCast(dlg, LANBENO.dlgOption)
@@ -220,6 +231,7 @@ Public Class JobTests
         f.mnuToolsOptions.PerformClick()
         Assert.True(shown)
         Assert.Equal(MouseButtons.Left, f.myMap.DragButton)
+        Assert.Equal(tmp, LANBENO.mLANBENO.sOpenDir)
         f.Close()
     End Sub
 
