@@ -316,7 +316,6 @@ Partial Module mMathStat
             While Counter <= ArraySize - 1 AndAlso SortedStepDiff(Counter) <= dynULimitArray(i_Renamed)
                 dynFreqArray(i_Renamed) = dynFreqArray(i_Renamed) + 1
                 Counter = Counter + 1
-                If Counter > ArraySize - 1 Then Exit While
             End While
         Next i_Renamed
 
