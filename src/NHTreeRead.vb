@@ -158,7 +158,7 @@ Module NHTreeRead
     End Function
 
     Private Sub ReadTreeByte(ByVal RootIndex As Integer, ByVal DNDTreeByte() As Byte, ByVal EndAt As Integer, ByVal bHasBranchLen As Boolean)
-        Dim k As Integer, TipOrder As Double
+        Dim k As Integer, BranchLen As Double
         Dim NodeCount As Integer
         Dim sTemp As String = ""
         Dim VNumTemp() As Byte
@@ -242,20 +242,20 @@ Module NHTreeRead
                         Next
                         ReDim VTemp(k - 1)
                         System.Buffer.BlockCopy(DNDTreeByte, StartAt + 1, VTemp, 0, k)
-                        TipOrder = Val(Encoding.Default.GetString(VTemp)) '枝长
+                        BranchLen = Val(Encoding.Default.GetString(VTemp)) '枝长
                         ' StartAt stops on the ",", and the loop's Next moves to the first byte of
                         ' the next sibling.
                         StartAt = i
                     Else '没有标值，设置默认值
-                        TipOrder = mDefaultBranchLen
+                        BranchLen = mDefaultBranchLen
                     End If
                 Else
                     '没有stTreeHasBranchLen---枝长=mDefaultBranchLen
-                    TipOrder = mDefaultBranchLen
+                    BranchLen = mDefaultBranchLen
                 End If
                 '以前的枝的枝长
                 SelectedNode = Root.FindNodeIndex(RootIndex)
-                AddNode(SelectedNode, TipOrder, sTemp)
+                AddNode(SelectedNode, BranchLen, sTemp)
                 ' The recursion has to follow AddNode directly. InNodeCount then holds the index
                 ' just given to the new node, and the nested call finds that node by it to hang
                 ' the bracket's contents under.
@@ -340,7 +340,7 @@ Module NHTreeRead
         Dim l As Integer
         Dim j As Integer
         Dim Bootstrap As Double
-        Dim TipOrder As Double
+        Dim BranchLen As Double
         Dim sTemp As String
         Dim IntDNDTreeByte(EndAt) As Byte
         For StartAt = 0 To EndAt  'NewPosition
@@ -380,17 +380,17 @@ Module NHTreeRead
                     ' bootstrap of 95, since Val stops at "]", and a branch length of 0.012.
                     k = InStr(sTemp, "]")
                     Bootstrap = Val(Left(sTemp, k))
-                    TipOrder = Val(Mid(sTemp, k + 1))
+                    BranchLen = Val(Mid(sTemp, k + 1))
                     StartAt = i
                 Else '没有标值，设置默认值
-                    TipOrder = mDefaultBranchLen
+                    BranchLen = mDefaultBranchLen
                     Bootstrap = 0
                 End If
                 '以前的枝的枝长
                 SelectedNode = Root.FindNodeIndex(RootIndex)
                 ' AddMRCNode attaches to the field SelectedNode, not a parameter, so the lookup
                 ' just above must come first. AddMRCNode then clears the field.
-                AddMRCNode(TipOrder, Bootstrap)
+                AddMRCNode(BranchLen, Bootstrap)
                 ReadTreeMRCByte(InNodeCount, IntDNDTreeByte, NodeCount)
             Else
                 k = 0
@@ -456,7 +456,7 @@ Module NHTreeRead
         Dim l As Integer
         Dim j As Integer
         Dim Bootstrap As Double
-        Dim TipOrder As Double
+        Dim BranchLen As Double
         Dim sTemp As String
         Dim IntDNDTreeByte(EndAt) As Byte
         For StartAt = 0 To EndAt  'NewPosition
@@ -492,17 +492,17 @@ Module NHTreeRead
                     sTemp = Encoding.Default.GetString(VNumTemp)
                     k = InStr(sTemp, "]")
                     Bootstrap = Val(Left(sTemp, k))
-                    TipOrder = Val(Mid(sTemp, k + 1))
+                    BranchLen = Val(Mid(sTemp, k + 1))
                     StartAt = i
                 Else '没有标值，设置默认值
-                    TipOrder = mDefaultBranchLen
+                    BranchLen = mDefaultBranchLen
                     Bootstrap = 0
                 End If
                 '以前的枝的枝长
                 SelectedNode = Root.FindNodeIndex(RootIndex)
                 ' Same order rule as in ReadTreeMRCByte. AddDatedNode does not clear SelectedNode
                 ' and sets no Parent on the new node.
-                AddDatedNode(TipOrder, Bootstrap)
+                AddDatedNode(BranchLen, Bootstrap)
                 ReadTreeDatedByte(InNodeCount, IntDNDTreeByte, NodeCount)
             Else
                 k = 0
@@ -801,7 +801,7 @@ Module NHTreeRead
         '三棵含所有deep-earlier branch的二叉树，最后面是最近的
         Dim mNHSubTree As String = ""
         Dim mOutThreeTree(2) As MyNode   '3 new branch nodes
-        Dim mSubTreeNode As New MyNode, mSubTreeNode2 As New MyNode
+        Dim mSubTreeNode2 As New MyNode
         Dim sError As String = ""
         Dim SumBranchLen As Double
         Dim i As Integer
@@ -851,7 +851,6 @@ Module NHTreeRead
         Root.Children.RemoveAt(1)
         Root.Children.RemoveAt(0)
         mSubTreeNode2 = Nothing
-        mSubTreeNode = Nothing
         For i = 0 To 2
             mOutThreeTree(i) = Nothing
         Next i
@@ -1055,68 +1054,68 @@ Module NHTreeRead
         Return NumOTU
     End Function
     Public Sub GetOTUFromTreeStr(ByRef sTree As String, ByRef OTUName() As String, ByRef NumOTU As Integer, ByRef bOutIsRooted As Boolean)
-        Dim ll As Integer
-        Dim pp As Integer
-        Dim TipOrder As Integer
+        Dim iComma As Integer
+        Dim iNameLen As Integer
+        Dim iNameStart As Integer
         Dim sCaption As String
         Dim i As Integer
         Dim k As Integer
         Dim nbyTree() As Byte
-        Dim nbySelectedSubTree() As Byte
+        Dim nbyNames() As Byte
         nbyTree = Encoding.Default.GetBytes(sTree)
         ' A name starts after each "(" or "," and runs to the next ":", "," or ")". Names are
         ' copied into this space-filled buffer one space apart. Labels after ")" are skipped
         ' because only "(" and "," start a name.
-        nbySelectedSubTree = Encoding.Default.GetBytes(Space(Len(sTree)))
+        nbyNames = Encoding.Default.GetBytes(Space(Len(sTree)))
         For i = 0 To UBound(nbyTree)
             Select Case nbyTree(i)
                 Case 40 '"("
-                    TipOrder = i + 1
+                    iNameStart = i + 1
                 Case 58 ': caption
-                    If TipOrder > 0 Then
-                        pp = i - TipOrder
-                        System.Buffer.BlockCopy(nbyTree, TipOrder, nbySelectedSubTree, k, pp)
-                        k = k + pp + 1
-                        TipOrder = 0
+                    If iNameStart > 0 Then
+                        iNameLen = i - iNameStart
+                        System.Buffer.BlockCopy(nbyTree, iNameStart, nbyNames, k, iNameLen)
+                        k = k + iNameLen + 1
+                        iNameStart = 0
                     End If
                 Case 44 ',
-                    ll = ll + 1
-                    If TipOrder > 0 Then
-                        pp = i - TipOrder
-                        System.Buffer.BlockCopy(nbyTree, TipOrder, nbySelectedSubTree, k, pp)
-                        k = k + pp + 1
-                        TipOrder = 0
+                    iComma = iComma + 1
+                    If iNameStart > 0 Then
+                        iNameLen = i - iNameStart
+                        System.Buffer.BlockCopy(nbyTree, iNameStart, nbyNames, k, iNameLen)
+                        k = k + iNameLen + 1
+                        iNameStart = 0
                     End If
-                    TipOrder = i + 1
+                    iNameStart = i + 1
                 Case 41 ')
-                    ll = ll + 1
-                    If TipOrder > 0 Then
-                        pp = i - TipOrder
-                        System.Buffer.BlockCopy(nbyTree, TipOrder, nbySelectedSubTree, k, pp)
-                        k = k + pp + 1
-                        TipOrder = 0
+                    iComma = iComma + 1
+                    If iNameStart > 0 Then
+                        iNameLen = i - iNameStart
+                        System.Buffer.BlockCopy(nbyTree, iNameStart, nbyNames, k, iNameLen)
+                        k = k + iNameLen + 1
+                        iNameStart = 0
                     End If
             End Select
         Next i
-        If (ll Mod 2 = 0) Then
+        If (iComma Mod 2 = 0) Then
             bOutIsRooted = True
-            NumOTU = ((ll + 2) \ 2)
+            NumOTU = ((iComma + 2) \ 2)
         Else
-            NumOTU = ((ll + 3) \ 2)
+            NumOTU = ((iComma + 3) \ 2)
         End If
         ' This keeps bytes 0 to k - 2, dropping the space after the last name.
-        ReDim Preserve nbySelectedSubTree(k - 2)
-        sCaption = Encoding.Default.GetString(nbySelectedSubTree)
+        ReDim Preserve nbyNames(k - 2)
+        sCaption = Encoding.Default.GetString(nbyNames)
         ' A name that contains a space comes back split into several names.
         OTUName = Split(sCaption, " ", -1, CompareMethod.Binary)
     End Sub
     Public Function DND2Nexus(ByRef sDndTree As String) As String
-        Dim IsRooted As Boolean
+        Dim bIsRooted As Boolean
         Dim NumOTU As Integer
         Dim strOTUName(-1) As String
         Dim i As Integer
         Dim sNexus As String
-        GetOTUFromTreeStr(sDndTree, strOTUName, NumOTU, IsRooted)
+        GetOTUFromTreeStr(sDndTree, strOTUName, NumOTU, bIsRooted)
         sNexus = "#NEXUS" & Environment.NewLine & "begin trees;" & Environment.NewLine & "  translate" & Environment.NewLine
         ' Names are numbered from 0. The loop leaves i at NumOTU - 1, so the last entry ends with
         ' ";": A, B, C give "0 A,", "1 B,", "2 C;".

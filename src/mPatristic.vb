@@ -199,9 +199,6 @@ Module mPatristic
         Dim bRootBifurcate As Boolean
         Dim bDropTree() As Boolean
         Dim dDropped2DArray(,) As Double
-        Dim lRowArray() As Double
-        Dim TreeByRowArray() As Double
-        Dim lDropRowLen() As Double
 
         PatristicFromNHTreeMult = False
         aLine = ""
@@ -224,10 +221,6 @@ Module mPatristic
 
         lAllTreesLen = UBound(sAllTrees) + 1
         ReDim bDropTree(lAllTreesLen - 1)
-
-        ReDim lRowArray(lAllTreesLen - 1)
-        ReDim TreeByRowArray(lAllTreesLen - 1)
-        ReDim lDropRowLen(lAllTreesLen - 1)
 
 
         '******************************************************************************************************************************************

@@ -1,4 +1,3 @@
-Imports System.Drawing.Drawing2D
 Module mPhylogeny
     ''' <summary>
     ''' Replaces each OTU name in the tree text with SpPrefix plus its index, and rewrites the name
@@ -91,7 +90,7 @@ Module mPhylogeny
     ''' bytTreeType and bNoBranch keep the caller's values.
     ''' </summary>
     Public Function TreeNoFrill(ByRef bytTreeType As Byte, sTreeDecorated As String, ByRef sTreeNoFrill As String, ByRef bNoBranch As Boolean, ByRef sErr As String) As Boolean
-        Dim j As Integer, i As Integer, k As Integer, l As Integer, sLeftSix As String, bStillTop As Boolean
+        Dim j As Integer, i As Integer, k As Integer, sLeftSix As String
         sLeftSix = Left(sTreeDecorated, 6)
         If UCase(sLeftSix) = "#NEXUS" Then
             PaupTree2NHTree(sTreeDecorated)

@@ -371,10 +371,9 @@ Module mPlotTree
         Dim _geo As structGeo
         Dim _markers As New GMap.NET.WindowsForms.GMapOverlay("markers")
         Dim _marker As GMap.NET.WindowsForms.GMapMarker
-        Dim _currentNOde As MyNode
         Dim routesOverlay As GMap.NET.WindowsForms.GMapOverlay
         Dim routes As GMap.NET.WindowsForms.GMapRoute
-        Dim CaptionStr As String = ""
+        Dim sError As String = ""
 
         ' Must run before the marker loop, which reads the tables by index.
         If mMarkerInitialized = False Or bCustomMarker Then InitializeMarkerType(bCustomMarker)
@@ -387,9 +386,8 @@ Module mPlotTree
 
         ' The caption of each tip must equal an OTUName entry exactly. GetCoord looks tips up by
         ' caption.
-        NHTreeRead.ReadNHTree(sTree, mRootNode, False, CaptionStr, " ") 'Parse tree data
+        NHTreeRead.ReadNHTree(sTree, mRootNode, False, sError, " ") 'Parse tree data
 
-        i = 0 : iMarkerTypeInd = 0
         ' OTUName, Lat, Lng and MarkerTypeInd must each have at least NumOTU elements. If NumOTU
         ' is 0, the first tip lookup in GetCoord throws.
         For i = 0 To NumOTU - 1
@@ -420,12 +418,6 @@ Module mPlotTree
         ' tree overlays on the old ones.
         inMap.Overlays.Add(_markers)
 
-
-        _currentNOde = New MyNode
-
-        'Cumulative values for calculating mean lat and long
-        Dim tLat, tLng As Double
-        tLat = 0 : tLng = 0
 
         'Calculate coordinates
         mRoutePoints = New List(Of GMap.NET.PointLatLng)
@@ -464,10 +456,8 @@ Module mPlotTree
         Dim _geo As structGeo
         Dim _markers As New GMap.NET.WindowsForms.GMapOverlay("markers")
         Dim _marker As GMap.NET.WindowsForms.GMapMarker
-        Dim _currentNOde As MyNode
         Dim routesOverlay As GMap.NET.WindowsForms.GMapOverlay
         Dim routes As GMap.NET.WindowsForms.GMapRoute
-        Dim CaptionStr As String = ""
         ' Stored module-wide, so it also applies to later PlotLANBENO calls.
         mRaiseVal = RaiseVal
 
@@ -476,7 +466,6 @@ Module mPlotTree
         'Populate geo data dictionary
         mDictGeo = New Dictionary(Of String, structGeo)
 
-        i = 0 : iMarkerTypeInd = 0
         For i = 0 To NumOTU - 1
             If bCustomMarker Then
                 iMarkerTypeInd = MarkerTypeInd(i) Mod 260
@@ -500,11 +489,6 @@ Module mPlotTree
         ' The markers are added and the route is positioned while the control is at zoom 6.
         ' NewZoom is applied only at the end.
         inMap.Zoom = 6
-        _currentNOde = New MyNode
-
-        'Cumulative values for calculating mean lat and long
-        Dim tLat, tLng As Double
-        tLat = 0 : tLng = 0
 
         'Calculate coordinates
         mRoutePoints = New List(Of GMap.NET.PointLatLng)
@@ -597,7 +581,6 @@ Module mPlotTree
         Dim _marker As GMap.NET.WindowsForms.GMapMarker
         Dim routesOverlay As GMap.NET.WindowsForms.GMapOverlay
         Dim routes As GMap.NET.WindowsForms.GMapRoute
-        Dim CaptionStr As String = ""
         ' Stored module-wide and read during the recursion below.
         mScaleFactor = ScaleFactor
         If mMarkerInitialized = False Or bCustomMarker Then InitializeMarkerType(bCustomMarker)
@@ -605,7 +588,6 @@ Module mPlotTree
         'Populate geo data dictionary
         mDictGeo = New Dictionary(Of String, structGeo)
 
-        i = 0 : iMarkerTypeInd = 0
         For i = 0 To NumOTU - 1
             If bCustomMarker Then
                 iMarkerTypeInd = MarkerTypeInd(i) Mod 260
