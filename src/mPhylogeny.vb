@@ -128,20 +128,20 @@ Module mPhylogeny
                     j = InStr(sTreeDecorated, ")") + 1
                     i = InStr(j, sTreeDecorated, ":")
                     If i - j > 0 Then 'Change ):[support]:branch to ):[branch] for NJ trees
-                        Dim sBranchL As String, bCutoff As Boolean
-                        sBranchL = Mid$(sTreeDecorated, j, i - j)
-                        If IsNumeric(sBranchL) Then
+                        Dim sSupport As String, bProportion As Boolean
+                        sSupport = Mid$(sTreeDecorated, j, i - j)
+                        If IsNumeric(sSupport) Then
                             ' Only the first label decides the scale. Below 1 means proportions,
                             ' scaled to percent: ")0.87:0.02" becomes "):[87]0.02", and CInt
                             ' rounds halves to even.
-                            bCutoff = (Val(sBranchL) < 1) '0-1 branch support else 0-100
+                            bProportion = (Val(sSupport) < 1) '0-1 branch support else 0-100
                             Do
                                 If i - j > 0 Then
-                                    sBranchL = Mid$(sTreeDecorated, j, i - j)
-                                    If bCutoff Then
-                                        sTreeDecorated = Replace(sTreeDecorated, ")" & sBranchL & ":", "):[" & CInt(Val(sBranchL) * 100) & "]")
+                                    sSupport = Mid$(sTreeDecorated, j, i - j)
+                                    If bProportion Then
+                                        sTreeDecorated = Replace(sTreeDecorated, ")" & sSupport & ":", "):[" & CInt(Val(sSupport) * 100) & "]")
                                     Else
-                                        sTreeDecorated = Replace(sTreeDecorated, ")" & sBranchL & ":", "):[" & sBranchL & "]")
+                                        sTreeDecorated = Replace(sTreeDecorated, ")" & sSupport & ":", "):[" & sSupport & "]")
                                     End If
                                     ' Resumes past the inserted "):[" so the rewritten text is not
                                     ' matched again.
@@ -158,8 +158,8 @@ Module mPhylogeny
                             ' reported as type 0.
                             Do
                                 If i - j > 0 Then
-                                    sBranchL = Mid$(sTreeDecorated, j, i - j)
-                                    sTreeDecorated = Replace(sTreeDecorated, ")" & sBranchL & ":", "):[" & sBranchL & "]")
+                                    sSupport = Mid$(sTreeDecorated, j, i - j)
+                                    sTreeDecorated = Replace(sTreeDecorated, ")" & sSupport & ":", "):[" & sSupport & "]")
                                 End If
                                 j = InStr(i + 5, sTreeDecorated, ")") + 1
                                 i = InStr(j, sTreeDecorated, ":")
@@ -182,7 +182,7 @@ Module mPhylogeny
     ''' the short labels.
     ''' </summary>
     Private Sub PaupTree2NHTree(ByRef sPAUPTree As String)
-        Dim i As Integer, j As Integer, k As Integer, sTransl As String, sTreeStatement As String
+        Dim i As Integer, j As Integer, k As Integer, sTransl As String, sTransLine As String
         Dim Trans() As String, STAX As Integer, STaxon() As String, sSTaxon() As String, sLineEnd As String, sPAUPTreeU As String
         Dim lIdx As Integer
         sTransl = ""
@@ -230,11 +230,11 @@ Module mPhylogeny
         ReDim sSTaxon(STAX - 1)
 
         For lIdx = STAX - 1 To 0 Step -1
-            sTreeStatement = Trim(Trans(lIdx))
-            If sTreeStatement <> "" Then
-                i = InStr(sTreeStatement, " ")
-                sSTaxon(lIdx) = Left(sTreeStatement, i - 1)
-                STaxon(lIdx) = Trim(Mid(sTreeStatement, i + 1))
+            sTransLine = Trim(Trans(lIdx))
+            If sTransLine <> "" Then
+                i = InStr(sTransLine, " ")
+                sSTaxon(lIdx) = Left(sTransLine, i - 1)
+                STaxon(lIdx) = Trim(Mid(sTransLine, i + 1))
             End If
         Next lIdx
 
