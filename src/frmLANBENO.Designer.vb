@@ -31,9 +31,9 @@ Partial Class frmLANBENO
         Me.mnuFileOpen2 = New System.Windows.Forms.ToolStripMenuItem()
         Me.ToolStripSeparator1 = New System.Windows.Forms.ToolStripSeparator()
         Me.mnuFilePrint = New System.Windows.Forms.ToolStripMenuItem()
-        Me.ToolStripMenuItem1 = New System.Windows.Forms.ToolStripSeparator()
+        Me.ToolStripSeparator4 = New System.Windows.Forms.ToolStripSeparator()
         Me.mnuFileSave = New System.Windows.Forms.ToolStripMenuItem()
-        Me.ToolStripMenuItem2 = New System.Windows.Forms.ToolStripSeparator()
+        Me.ToolStripSeparator5 = New System.Windows.Forms.ToolStripSeparator()
         Me.mnuFileExit = New System.Windows.Forms.ToolStripMenuItem()
         Me.mnuMap = New System.Windows.Forms.ToolStripMenuItem()
         Me.mnuMapBing = New System.Windows.Forms.ToolStripMenuItem()
@@ -61,16 +61,16 @@ Partial Class frmLANBENO
         Me.mnuMapCopy = New System.Windows.Forms.ToolStripMenuItem()
         Me.mnuBranchWidth = New System.Windows.Forms.ToolStripMenuItem()
         Me.mnuBranchWidth1 = New System.Windows.Forms.ToolStripMenuItem()
-        Me.BranchWidth2 = New System.Windows.Forms.ToolStripMenuItem()
-        Me.BranchWidth3 = New System.Windows.Forms.ToolStripMenuItem()
-        Me.BranchWidth4 = New System.Windows.Forms.ToolStripMenuItem()
+        Me.mnuBranchWidth2 = New System.Windows.Forms.ToolStripMenuItem()
+        Me.mnuBranchWidth3 = New System.Windows.Forms.ToolStripMenuItem()
+        Me.mnuBranchWidth4 = New System.Windows.Forms.ToolStripMenuItem()
         Me.mnuTools = New System.Windows.Forms.ToolStripMenuItem()
         Me.mnuToolsOptions = New System.Windows.Forms.ToolStripMenuItem()
-        Me.TestToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
+        Me.mnuToolsTest = New System.Windows.Forms.ToolStripMenuItem()
         Me.mnuHelp = New System.Windows.Forms.ToolStripMenuItem()
         Me.mnuHelpAbout = New System.Windows.Forms.ToolStripMenuItem()
         Me.mnuHelpUserManual = New System.Windows.Forms.ToolStripMenuItem()
-        Me.TestToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.mnuHelpTest = New System.Windows.Forms.ToolStripMenuItem()
         Me.OpenFileDialog1 = New System.Windows.Forms.OpenFileDialog()
         Me.SaveFileDialog1 = New System.Windows.Forms.SaveFileDialog()
         Me.PrintPreviewDialog1 = New System.Windows.Forms.PrintPreviewDialog()
@@ -123,7 +123,7 @@ Partial Class frmLANBENO
         '
         'mnuFile
         '
-        Me.mnuFile.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuFileOpen, Me.mnuFileOpen2, Me.ToolStripSeparator1, Me.mnuFilePrint, Me.ToolStripMenuItem1, Me.mnuFileSave, Me.ToolStripMenuItem2, Me.mnuFileExit})
+        Me.mnuFile.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuFileOpen, Me.mnuFileOpen2, Me.ToolStripSeparator1, Me.mnuFilePrint, Me.ToolStripSeparator4, Me.mnuFileSave, Me.ToolStripSeparator5, Me.mnuFileExit})
         Me.mnuFile.Name = "mnuFile"
         Me.mnuFile.Size = New System.Drawing.Size(37, 20)
         Me.mnuFile.Text = "File"
@@ -151,10 +151,10 @@ Partial Class frmLANBENO
         Me.mnuFilePrint.Size = New System.Drawing.Size(302, 22)
         Me.mnuFilePrint.Text = "&Print"
         '
-        'ToolStripMenuItem1
+        'ToolStripSeparator4
         '
-        Me.ToolStripMenuItem1.Name = "ToolStripMenuItem1"
-        Me.ToolStripMenuItem1.Size = New System.Drawing.Size(299, 6)
+        Me.ToolStripSeparator4.Name = "ToolStripSeparator4"
+        Me.ToolStripSeparator4.Size = New System.Drawing.Size(299, 6)
         '
         'mnuFileSave
         '
@@ -162,10 +162,10 @@ Partial Class frmLANBENO
         Me.mnuFileSave.Size = New System.Drawing.Size(302, 22)
         Me.mnuFileSave.Text = "&Save"
         '
-        'ToolStripMenuItem2
+        'ToolStripSeparator5
         '
-        Me.ToolStripMenuItem2.Name = "ToolStripMenuItem2"
-        Me.ToolStripMenuItem2.Size = New System.Drawing.Size(299, 6)
+        Me.ToolStripSeparator5.Name = "ToolStripSeparator5"
+        Me.ToolStripSeparator5.Size = New System.Drawing.Size(299, 6)
         '
         'mnuFileExit
         '
@@ -325,7 +325,7 @@ Partial Class frmLANBENO
         '
         'mnuBranchWidth
         '
-        Me.mnuBranchWidth.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuBranchWidth1, Me.BranchWidth2, Me.BranchWidth3, Me.BranchWidth4})
+        Me.mnuBranchWidth.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuBranchWidth1, Me.mnuBranchWidth2, Me.mnuBranchWidth3, Me.mnuBranchWidth4})
         Me.mnuBranchWidth.Name = "mnuBranchWidth"
         Me.mnuBranchWidth.Size = New System.Drawing.Size(88, 20)
         Me.mnuBranchWidth.Text = "BranchWidth"
@@ -336,27 +336,27 @@ Partial Class frmLANBENO
         Me.mnuBranchWidth1.Size = New System.Drawing.Size(80, 22)
         Me.mnuBranchWidth1.Text = "1"
         '
-        'BranchWidth2
+        'mnuBranchWidth2
         '
-        Me.BranchWidth2.Name = "BranchWidth2"
-        Me.BranchWidth2.Size = New System.Drawing.Size(80, 22)
-        Me.BranchWidth2.Text = "2"
+        Me.mnuBranchWidth2.Name = "mnuBranchWidth2"
+        Me.mnuBranchWidth2.Size = New System.Drawing.Size(80, 22)
+        Me.mnuBranchWidth2.Text = "2"
         '
-        'BranchWidth3
+        'mnuBranchWidth3
         '
-        Me.BranchWidth3.Name = "BranchWidth3"
-        Me.BranchWidth3.Size = New System.Drawing.Size(80, 22)
-        Me.BranchWidth3.Text = "3"
+        Me.mnuBranchWidth3.Name = "mnuBranchWidth3"
+        Me.mnuBranchWidth3.Size = New System.Drawing.Size(80, 22)
+        Me.mnuBranchWidth3.Text = "3"
         '
-        'BranchWidth4
+        'mnuBranchWidth4
         '
-        Me.BranchWidth4.Name = "BranchWidth4"
-        Me.BranchWidth4.Size = New System.Drawing.Size(80, 22)
-        Me.BranchWidth4.Text = "4"
+        Me.mnuBranchWidth4.Name = "mnuBranchWidth4"
+        Me.mnuBranchWidth4.Size = New System.Drawing.Size(80, 22)
+        Me.mnuBranchWidth4.Text = "4"
         '
         'mnuTools
         '
-        Me.mnuTools.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuToolsOptions, Me.TestToolStripMenuItem1})
+        Me.mnuTools.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuToolsOptions, Me.mnuToolsTest})
         Me.mnuTools.Name = "mnuTools"
         Me.mnuTools.Size = New System.Drawing.Size(47, 20)
         Me.mnuTools.Text = "Tools"
@@ -367,15 +367,15 @@ Partial Class frmLANBENO
         Me.mnuToolsOptions.Size = New System.Drawing.Size(116, 22)
         Me.mnuToolsOptions.Text = "Options"
         '
-        'TestToolStripMenuItem1
+        'mnuToolsTest
         '
-        Me.TestToolStripMenuItem1.Name = "TestToolStripMenuItem1"
-        Me.TestToolStripMenuItem1.Size = New System.Drawing.Size(116, 22)
-        Me.TestToolStripMenuItem1.Text = "Test"
+        Me.mnuToolsTest.Name = "mnuToolsTest"
+        Me.mnuToolsTest.Size = New System.Drawing.Size(116, 22)
+        Me.mnuToolsTest.Text = "Test"
         '
         'mnuHelp
         '
-        Me.mnuHelp.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuHelpAbout, Me.mnuHelpUserManual, Me.TestToolStripMenuItem})
+        Me.mnuHelp.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuHelpAbout, Me.mnuHelpUserManual, Me.mnuHelpTest})
         Me.mnuHelp.Name = "mnuHelp"
         Me.mnuHelp.Size = New System.Drawing.Size(44, 20)
         Me.mnuHelp.Text = "Help"
@@ -392,11 +392,11 @@ Partial Class frmLANBENO
         Me.mnuHelpUserManual.Size = New System.Drawing.Size(140, 22)
         Me.mnuHelpUserManual.Text = "User manual"
         '
-        'TestToolStripMenuItem
+        'mnuHelpTest
         '
-        Me.TestToolStripMenuItem.Name = "TestToolStripMenuItem"
-        Me.TestToolStripMenuItem.Size = New System.Drawing.Size(140, 22)
-        Me.TestToolStripMenuItem.Text = "Test"
+        Me.mnuHelpTest.Name = "mnuHelpTest"
+        Me.mnuHelpTest.Size = New System.Drawing.Size(140, 22)
+        Me.mnuHelpTest.Text = "Test"
         '
         'OpenFileDialog1
         '
@@ -456,9 +456,9 @@ Partial Class frmLANBENO
     Friend WithEvents mnuFileOpen As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents mnuFilePrint As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator4 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents mnuFileSave As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ToolStripMenuItem2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator5 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents mnuFileExit As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuHelp As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuHelpAbout As System.Windows.Forms.ToolStripMenuItem
@@ -471,15 +471,13 @@ Partial Class frmLANBENO
     Friend WithEvents mnuMap As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuMapRegular As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuMapHybrid As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ToolStripMenuItem3 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ToolStripMenuItem4 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuMapSatellite As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuBranchWidth As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuBranchWidth1 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents BranchWidth2 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents BranchWidth3 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents BranchWidth4 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents TestToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuBranchWidth2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuBranchWidth3 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuBranchWidth4 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuHelpTest As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuMapBing As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuMapGoogle As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripSeparator3 As System.Windows.Forms.ToolStripSeparator
@@ -504,6 +502,6 @@ Partial Class frmLANBENO
     Friend WithEvents mnuMapVerticalCustom As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents mnuMapCopy As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents TestToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuToolsTest As System.Windows.Forms.ToolStripMenuItem
 
 End Class

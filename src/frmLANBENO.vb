@@ -16,7 +16,6 @@ Public Class frmLANBENO
     Private Sub frmLANBENO_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim iFound, i As Integer
         Dim sLines() As String
-        Dim asDir() As String
         Dim sLine, sDir As String
 
         iFound = 0
@@ -71,18 +70,16 @@ Public Class frmLANBENO
     End Sub
 
     Private Sub mnuFileOpen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFileOpen.Click
-        Dim iFound, iMarker, NumCol, ind1, i, n, EndOTU As Integer
+        Dim iFound, NumCol, i, EndOTU As Integer
         Dim asInput() As String
         Dim asTemp() As String
-        Dim sLine As String
         Dim sSep As String
         Dim meanLat, meanLng As Double
         Dim LatTotal, LatTSTotal, VarLat As Double
         Dim LngTotal, LngTSTotal, VarLng As Double
         Dim ipt As Integer
         Dim sFileName As String
-        Dim FileArray As String
-        Dim sGeoData As String
+        Dim sFileText As String
         Dim sTree As String
 
         Dim count As Integer
@@ -93,21 +90,19 @@ Public Class frmLANBENO
 
         EndOTU = 0
         NumCol = 0
-        iMarker = 0
-        n = 0
 
 
         'Select a LANBENO file----------------
         sFileName = GetOpenFileName("Open LANBENO file", "lanbeno,LANBENO,txt,dat,TXT,DAT,Txt,Dat", OpenFileDialog1, sOpenDir, "")
         If sFileName = "" Then Exit Sub
-        FileArray = File.ReadAllText(sFileName)
-        sSep = GetLineEnd(FileArray)
+        sFileText = File.ReadAllText(sFileName)
+        sSep = GetLineEnd(sFileText)
 
         asInput = {}
-        If InStr(FileArray, "#") > 0 Then
+        If InStr(sFileText, "#") > 0 Then
             ' Non-comment lines are packed to the front in place, and count is the number kept.
             ' Comment removal runs only if a "#" appears somewhere in the file.
-            asInput = Split(FileArray, sSep)
+            asInput = Split(sFileText, sSep)
             For i = 0 To UBound(asInput)
                 If Strings.Left(asInput(i), 1) <> "#" Then   'delete comment lines
                     asInput(count) = asInput(i)
@@ -115,25 +110,25 @@ Public Class frmLANBENO
                 End If
             Next i
             ReDim Preserve asInput(count - 1)
-            FileArray = String.Join(sSep, asInput)
+            sFileText = String.Join(sSep, asInput)
         End If
 
         'Handle tree------------------
-        iFound = InStr(FileArray, ";")
+        iFound = InStr(sFileText, ";")
         ' The tree is everything up to and including the first ";". The file must contain one:
         ' with none, InStr returns 0 and the search on the next line throws, because its start
         ' must be at least 1.
-        sTree = Strings.Left(FileArray, iFound)
-        iFound = InStr(iFound, FileArray, sSep)
-        FileArray = Mid(FileArray, iFound + sSep.Length)
+        sTree = Strings.Left(sFileText, iFound)
+        iFound = InStr(iFound, sFileText, sSep)
+        sFileText = Mid(sFileText, iFound + sSep.Length)
 
         'Handles geodata lines----------
         ReDim asTemp(-1)
         ' Tabs and commas become spaces so LineParser3 splits on spaces only. An OTU name
         ' therefore cannot contain a space, tab or comma.
-        FileArray = Replace(FileArray, vbTab, " ")
-        FileArray = Replace(FileArray, ",", " ")
-        asInput = Split(FileArray, sSep)
+        sFileText = Replace(sFileText, vbTab, " ")
+        sFileText = Replace(sFileText, ",", " ")
+        asInput = Split(sFileText, sSep)
 
         ' Trailing blank lines are skipped: EndOTU is the last non-blank line. Blank lines in the
         ' middle are kept and parsed as rows. If every line is blank, EndOTU stays 0.
@@ -252,7 +247,7 @@ Public Class frmLANBENO
     End Sub
 
     Private Sub TrackBar1_Scroll(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TrackBar1.Scroll
-        myMap.Zoom = CInt(TrackBar1.Value)
+        myMap.Zoom = TrackBar1.Value
     End Sub
 
     Private Sub mnuFilePrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFilePrint.Click
@@ -330,19 +325,19 @@ Public Class frmLANBENO
             Me.myMap.Refresh()
         End If
     End Sub
-    Private Sub BranchWidth2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BranchWidth2.Click
+    Private Sub mnuBranchWidth2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuBranchWidth2.Click
         If Me.myMap.Overlays.Count > 0 Then
             Me.myMap.Overlays(1).Routes(0).Stroke = New Pen(Color.Red, 2)
             Me.myMap.Refresh()
         End If
     End Sub
-    Private Sub BranchWidth3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BranchWidth3.Click
+    Private Sub mnuBranchWidth3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuBranchWidth3.Click
         If Me.myMap.Overlays.Count > 0 Then
             Me.myMap.Overlays(1).Routes(0).Stroke = New Pen(Color.Red, 3)
             Me.myMap.Refresh()
         End If
     End Sub
-    Private Sub BranchWidth4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BranchWidth4.Click
+    Private Sub mnuBranchWidth4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuBranchWidth4.Click
         If Me.myMap.Overlays.Count > 0 Then
             Me.myMap.Overlays(1).Routes(0).Stroke = New Pen(Color.Red, 4)
             Me.myMap.Refresh()
@@ -361,7 +356,7 @@ Public Class frmLANBENO
         End Try
     End Sub
 
-    Private Sub TestToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TestToolStripMenuItem.Click
+    Private Sub mnuHelpTest_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuHelpTest.Click
         'Convert a consensus tree (with bootstrap values), 
         'with similar levels of each OTU, to a simplified, hopefully more standard tree.
         Dim Cutoff As Double
@@ -445,31 +440,26 @@ Public Class frmLANBENO
     Private Sub mnuFileOpen2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFileOpen2.Click
         If sOpenDir = "" Then sOpenDir = CurDir()
 
-        Dim iFound, iMarker, NumCol, ind1, i, n, EndOTU As Integer
+        Dim NumCol, i, EndOTU As Integer
         Dim asInput() As String
         Dim asTemp() As String
-        Dim sLine As String
         Dim sSep As String
         Dim meanLat, meanLng As Double
         Dim LatTotal, LatTSTotal, VarLat As Double
         Dim LngTotal, LngTSTotal, VarLng As Double
         Dim ipt As Integer
-        Dim sFileName As String
         Dim sGeoFile As String
-        Dim FileArray As String
-        Dim sGeoData As String
+        Dim sFileText As String
         Dim sTreeFile As String
-        Dim sTree As String
-        Dim sTreeD As String
-        Dim bModified As Boolean
+        Dim sTreeNoFrill As String
+        Dim bNoBranch As Boolean
 
-        Dim count, istart, iend As Integer
-        Dim TreeArray As String
-        Dim pTreeString(), sMSG, sMSG2 As String
-        Dim bTPC As Byte
+        Dim count As Integer
+        Dim sTreeText As String
+        Dim sMSG As String
+        Dim bytTreeType As Byte
 
         count = 0
-        iFound = 0
 
         'Select a tree file and standardize it-----------
         sTreeFile = ""
@@ -477,32 +467,32 @@ Public Class frmLANBENO
         If Not dlgOpen2.GetTreeGeoInput(sTreeFile, sGeoFile) Then Exit Sub
         NumCol = 0
 
-        sTreeD = ""
-        TreeArray = File.ReadAllText(sTreeFile)
+        sTreeNoFrill = ""
+        sTreeText = File.ReadAllText(sTreeFile)
 
         sMSG = ""
-        ' The standardized tree goes to sTreeD, which is what gets plotted. A nonzero bTPC marks a
-        ' tree that looks like a consensus tree.
-        If Not TreeNoFrill(bTPC, TreeArray, sTreeD, bModified, sMSG) Then    'no need to get the branch length.
+        ' The standardized tree goes to sTreeNoFrill, which is what gets plotted. A nonzero
+        ' bytTreeType marks a tree that looks like a consensus tree.
+        If Not TreeNoFrill(bytTreeType, sTreeText, sTreeNoFrill, bNoBranch, sMSG) Then    'no need to get the branch length.
             MsgBox("Error in Tree:" & vbNewLine & sMSG)
             Exit Sub
         End If
 
-        If bTPC <> 0 AndAlso MsgBox("The input tree looks like a consensus tree (which is not standardized), and may not be displayed properly. Proceed?", vbYesNo, "User input") = vbNo Then
+        If bytTreeType <> 0 AndAlso MsgBox("The input tree looks like a consensus tree (which is not standardized), and may not be displayed properly. Proceed?", vbYesNo, "User input") = vbNo Then
             Exit Sub
         End If
 
         'Select a geo file and handle geo data file---------------
-        FileArray = File.ReadAllText(sGeoFile)
-        sSep = GetLineEnd(FileArray)
+        sFileText = File.ReadAllText(sGeoFile)
+        sSep = GetLineEnd(sFileText)
 
         ReDim asTemp(-1)
-        FileArray = Replace(FileArray, vbTab, " ")
-        FileArray = Replace(FileArray, ",", " ")
-        asInput = Split(FileArray, sSep)
+        sFileText = Replace(sFileText, vbTab, " ")
+        sFileText = Replace(sFileText, ",", " ")
+        asInput = Split(sFileText, sSep)
         ' Here tabs and commas are replaced before comment lines are removed. The rejoined text is
         ' split again, so asInput holds only the kept lines.
-        If InStr(FileArray, "#") > 0 Then
+        If InStr(sFileText, "#") > 0 Then
             For i = 0 To UBound(asInput)
                 If Strings.Left(asInput(i), 1) <> "#" Then   'delete comment lines
                     asInput(count) = asInput(i)
@@ -510,8 +500,8 @@ Public Class frmLANBENO
                 End If
             Next i
             ReDim Preserve asInput(count - 1)
-            FileArray = String.Join(sSep, asInput)
-            asInput = Split(FileArray, sSep)
+            sFileText = String.Join(sSep, asInput)
+            asInput = Split(sFileText, sSep)
         End If
         For i = asInput.Length - 1 To 0 Step -1
             If Trim(asInput(i)) <> "" Then
@@ -583,7 +573,7 @@ Public Class frmLANBENO
 
         'LANBENO(1 for real, 0 for cladogram)---------
         mNumOTU = EndOTU + 1
-        If PlotLANBENO(sTreeD, mOTUName, mLat, mLng, mMarkerInd, mNumOTU, myMap, 1, True) Then
+        If PlotLANBENO(sTreeNoFrill, mOTUName, mLat, mLng, mMarkerInd, mNumOTU, myMap, 1, True) Then
             MsgBox("Right mouse button to drag map, middle mouse wheel to zoom, and mouse over markers to see species names.")
         End If
         myMap.Position = New GMap.NET.PointLatLng(meanLat, meanLng)

@@ -108,7 +108,7 @@ Public Class JobTests
     <Fact>
     Public Sub BranchWidth_RedrawsRedLineAtWidth()
         Dim f = OpenedForm()
-        f.BranchWidth3.PerformClick()
+        f.mnuBranchWidth3.PerformClick()
         Assert.Equal(3.0F, f.myMap.Overlays(1).Routes(0).Stroke.Width)
         Assert.Equal(Color.Red, f.myMap.Overlays(1).Routes(0).Stroke.Color)
         f.Close()
@@ -243,7 +243,7 @@ Public Class JobTests
                                                                                                           sText = DirectCast(frm, LANBENO.frmTest).txtDisplay.Text
                                                                                                           frm.Close()
                                                                                                       End Sub)
-        f.TestToolStripMenuItem.PerformClick()
+        f.mnuHelpTest.PerformClick()
         Assert.Equal("((A,B)0.95,(C,D,E)0.9);", sText)
         f.Close()
     End Sub
