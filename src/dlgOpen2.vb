@@ -31,12 +31,12 @@ Public Class dlgOpen2
         mTreeFile = txtTreeFile.Text
         mGeoFile = txtGeoFile.Text
         ' The tree file is checked first, so only the first missing file is reported.
-        If Not ((IO.File.Exists(mTreeFile))) Then
+        If Not IO.File.Exists(mTreeFile) Then
             MsgBox("Your input tree file " & mTreeFile & " does not exist.")
             mDone = False
             Exit Sub
         End If
-        If Not ((IO.File.Exists(mGeoFile))) Then
+        If Not IO.File.Exists(mGeoFile) Then
             MsgBox("Your input geogrpahic data file " & mGeoFile & " does not exist.")
             mDone = False
             Exit Sub

@@ -1,5 +1,4 @@
 Imports System.Text.RegularExpressions
-Imports System.Drawing.Drawing2D
 '''<summary>
 ''' routines for working with windows forms RichTextBoxes
 ''' </summary>
@@ -165,14 +164,13 @@ Module mRichText
     Public Function GetWordUnderMouse(ByRef Rtf As RichTextBox, X As Integer, Y As Integer) As String
         'Extract the word below the mouse
         On Error Resume Next
-        Dim i As Integer, lsChr As String, end_space As Integer, start_space As Integer, first_space As Integer, first_star As Integer, last_star As Integer
-        Dim last_space As Integer, lnStart As Integer, pointTest As Point, pointTest2 As Point, lsResult As String, rtbtext As String, lnTextLength As Integer
+        Dim i As Integer, lsChr As String, end_space As Integer, start_space As Integer
+        Dim lnStart As Integer, pointTest As Point, lsResult As String, rtbtext As String, lnTextLength As Integer
 
         lsResult = vbNullString
         pointTest = New Point(X, Y)
         With Rtf
             lnTextLength = Len(.Text)
-            pointTest2 = New Point(X + 20, Y + 20)
             rtbtext = .Text
             ' Mid counts from 1, so the character under the pointer is at lnStart + 1. A word at
             ' the start or the end of the text runs to that end.

@@ -19,7 +19,7 @@ Module mStrUtilNuc
     ''' </summary>
     Public Function PackNuc(ByVal NucByte() As Byte, ByVal iSeqLen As Integer, ByRef OutByte() As Byte) As Boolean
 
-        Dim iPackedLen, iPosOri, iPosPacked As Integer
+        Dim iPosOri, iPosPacked As Integer
 
         ' OutByte is replaced by a new zero-filled array, so whatever the caller held in it is
         ' gone whether packing succeeds or not. A part group takes a byte too: iSeqLen 10 gives

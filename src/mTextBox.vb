@@ -4,7 +4,7 @@ Module mTextBox
 
 	Sub Text2Array(txtIn As Object, ByRef sArray() As String, ByRef lNumLine As Integer, ByRef LineLen() As Integer)
 		Dim L As Integer
-		sArray = CType(txtIn.Lines, String())
+		sArray = txtIn.Lines
 		' An empty Lines array gives zero lines and an empty LineLen.
 		lNumLine = UBound(sArray) + 1
 		ReDim LineLen(lNumLine - 1)
