@@ -77,7 +77,7 @@ Public Class frmLANBENO
         Dim meanLat, meanLng As Double
         Dim LatTotal, LatTSTotal, VarLat As Double
         Dim LngTotal, LngTSTotal, VarLng As Double
-        Dim ipt As Integer
+        Dim NumRow As Integer
         Dim sFileName As String
         Dim sFileText As String
         Dim sTree As String
@@ -160,7 +160,7 @@ Public Class frmLANBENO
         LngTotal = mLng(0)
         LngTSTotal = mLng(0) ^ 2
         ' The number of rows, including the first, used as the divisor for means and variances.
-        ipt = EndOTU + 1
+        NumRow = EndOTU + 1
 
         myMap.Overlays.Clear()
 
@@ -177,11 +177,11 @@ Public Class frmLANBENO
                 LngTotal = LngTotal + mLng(i)
                 LngTSTotal = LngTSTotal + mLng(i) * mLng(i)
             Next i
-            meanLat = LatTotal / ipt
-            meanLng = LngTotal / ipt
+            meanLat = LatTotal / NumRow
+            meanLng = LngTotal / NumRow
             'use sort(sorting variance from big to small) for better looking-----------
-            VarLat = LatTSTotal / ipt - meanLat * meanLat
-            VarLng = LngTSTotal / ipt - meanLng * meanLng
+            VarLat = LatTSTotal / NumRow - meanLat * meanLat
+            VarLng = LngTSTotal / NumRow - meanLng * meanLng
             If VarLat > VarLng Then
                 QuickSort3ArrayA(mLat, mLng, mOTUName, 0, EndOTU)
             Else
@@ -205,8 +205,8 @@ Public Class frmLANBENO
                 LatTotal = LatTotal + mLat(i)
                 LngTotal = LngTotal + mLng(i)
             Next i
-            meanLat = LatTotal / ipt
-            meanLng = LngTotal / ipt
+            meanLat = LatTotal / NumRow
+            meanLng = LngTotal / NumRow
         End If
 
         ' The Raised and Vertical handlers reuse these arrays. Until a file is opened they are
@@ -447,7 +447,7 @@ Public Class frmLANBENO
         Dim meanLat, meanLng As Double
         Dim LatTotal, LatTSTotal, VarLat As Double
         Dim LngTotal, LngTSTotal, VarLng As Double
-        Dim ipt As Integer
+        Dim NumRow As Integer
         Dim sGeoFile As String
         Dim sFileText As String
         Dim sTreeFile As String
@@ -527,7 +527,7 @@ Public Class frmLANBENO
         LatTSTotal = mLat(0) ^ 2
         LngTotal = mLng(0)
         LngTSTotal = mLng(0) ^ 2
-        ipt = EndOTU + 1
+        NumRow = EndOTU + 1
 
         'For 4 column geoData--------
         If NumCol = 3 Then
@@ -542,11 +542,11 @@ Public Class frmLANBENO
                 LngTotal = LngTotal + mLng(i)
                 LngTSTotal = LngTSTotal + mLng(i) * mLng(i)
             Next i
-            meanLat = LatTotal / ipt
-            meanLng = LngTotal / ipt
+            meanLat = LatTotal / NumRow
+            meanLng = LngTotal / NumRow
 
-            VarLat = LatTSTotal / ipt - meanLat * meanLat
-            VarLng = LngTSTotal / ipt - meanLng * meanLng
+            VarLat = LatTSTotal / NumRow - meanLat * meanLat
+            VarLng = LngTSTotal / NumRow - meanLng * meanLng
             If VarLat > VarLng Then
                 QuickSort3ArrayA(mLat, mLng, mOTUName, 0, EndOTU)
             Else
@@ -567,8 +567,8 @@ Public Class frmLANBENO
                 LatTotal = LatTotal + mLat(i)
                 LngTotal = LngTotal + mLng(i)
             Next i
-            meanLat = LatTotal / ipt
-            meanLng = LngTotal / ipt
+            meanLat = LatTotal / NumRow
+            meanLng = LngTotal / NumRow
         End If
 
         'LANBENO(1 for real, 0 for cladogram)---------
