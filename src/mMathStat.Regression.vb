@@ -86,39 +86,39 @@ Partial Module mMathStat
     Public Sub RegLSThroOrigin(ByRef XArray As Object, ByRef YArray As Object, ByVal NumCase As Integer, ByRef Slope As Double, ByRef SigmaSlope As Double, ByRef T As Double, ByRef Prob As Double, ByRef MultipleR As Double)
         Dim SS As Double   'sum of the squares of the x values
         Dim p As Double   'sum of the products x(i)*y(i)
-        Dim q_Renamed As Double   'sum of the y(i)^2
+        Dim q As Double   'sum of the y(i)^2
         Dim vSSquare As Double
         Dim df As Integer 'degrees of freedom
-        Dim i_Renamed As Integer
+        Dim i As Integer
         Dim vSigmaSquare As Double    'sum of the variances (ljk - Lj L.k/n)
 
         SS = 0.0#
         p = 0.0#
-        q_Renamed = 0.0#
+        q = 0.0#
 
-        For i_Renamed = 0 To NumCase - 1
-            p = p + (XArray(i_Renamed) * YArray(i_Renamed))
-            SS = SS + (XArray(i_Renamed) ^ 2)
-            q_Renamed = q_Renamed + (YArray(i_Renamed) ^ 2)
-        Next i_Renamed
+        For i = 0 To NumCase - 1
+            p = p + (XArray(i) * YArray(i))
+            SS = SS + (XArray(i) ^ 2)
+            q = q + (YArray(i) ^ 2)
+        Next i
 
         ' With no intercept, p^2/SS is the explained sum of squares about zero. MultipleR is
         ' therefore uncentred and is not the Pearson r of RegLS.
         vSSquare = p ^ 2 / SS
-        MultipleR = Math.Sqrt(vSSquare / q_Renamed)
+        MultipleR = Math.Sqrt(vSSquare / q)
 
         Slope = p / SS
 
         ' Only the slope is fitted, so one degree of freedom is used. For example, x = 1,2,3 and y
         ' = 2,4,6 give p = 28, SS = 14, Slope = 2 and a zero residual, which makes SigmaSlope 0.
         df = NumCase - 1
-        vSigmaSquare = (q_Renamed - (p ^ 2) / SS) / df
+        vSigmaSquare = (q - (p ^ 2) / SS) / df
 
         SigmaSlope = Math.Sqrt(vSigmaSquare / SS)
 
         T = Slope / SigmaSlope
 
-        Prob = 2 * LANBENO.TArea(Math.Abs(T), df)
+        Prob = 2 * TArea(Math.Abs(T), df)
 
     End Sub
     '********************************************************************
@@ -155,73 +155,73 @@ Partial Module mMathStat
 
     Public Sub RegLSThroOriginMult(ByRef XMat As Object, ByVal NumCase As Integer, ByVal NumX As Integer, ByRef Slope(,) As Double, ByRef Prob(,) As Double, ByRef MultipleR(,) As Double)
         Dim df As Integer 'degrees of freedom
-        Dim i_Renamed, j_Renamed, k As Integer
+        Dim i, j, k As Integer
         Dim vSigmaSquare As Double  'sum of the variances (ljk - Lj L.k/n)
         Dim Sigma As Double  'sqrt(ResidSquare/(n-1))
         Dim SS As Double   'sum of the squares of the x values
         Dim p As Double   'sum of the products x(i)*y(i)
-        Dim q_Renamed As Double   'sum of the y(i)^2
+        Dim q As Double   'sum of the y(i)^2
         Dim vSSquare As Double
         Dim t0 As Double 'student t statistic for a sample linear least squares
 
         ' Each unordered pair of columns is visited once, with i > j. For Slope(i,j), column i is
         ' x and column j is y; Slope(j,i) is the reverse fit. Slope, Prob and MultipleR must
         ' already be sized at least NumX by NumX.
-        For i_Renamed = 1 To NumX - 1
-            For j_Renamed = 0 To i_Renamed - 1
+        For i = 1 To NumX - 1
+            For j = 0 To i - 1
 
                 SS = 0.0#
                 p = 0.0#
-                q_Renamed = 0.0#
+                q = 0.0#
 
                 For k = 0 To NumCase - 1
-                    p = p + (XMat(k, i_Renamed) * XMat(k, j_Renamed))
-                    SS = SS + (XMat(k, i_Renamed) ^ 2)
-                    q_Renamed = q_Renamed + (XMat(k, j_Renamed) ^ 2)
+                    p = p + (XMat(k, i) * XMat(k, j))
+                    SS = SS + (XMat(k, i) ^ 2)
+                    q = q + (XMat(k, j) ^ 2)
                 Next k
 
-                'if SS = 0, then X_Renamed(i) is all zero so theres'
+                'if SS = 0, then X(i) is all zero so theres'
                 'no point in calculating T, SigmaSlope, etc. Also'
                 'if q = 0, then YArray is zero.  no point in calculating'
                 'other important stuff either.'
 
-                If SS = 0 Or q_Renamed = 0 Then
-                    Slope(i_Renamed, j_Renamed) = 0
-                    Slope(j_Renamed, i_Renamed) = 0
-                    Prob(i_Renamed, j_Renamed) = 1
-                    MultipleR(i_Renamed, j_Renamed) = 0
+                If SS = 0 Or q = 0 Then
+                    Slope(i, j) = 0
+                    Slope(j, i) = 0
+                    Prob(i, j) = 1
+                    MultipleR(i, j) = 0
                 Else
 
                     vSSquare = p ^ 2 / SS
-                    MultipleR(i_Renamed, j_Renamed) = Math.Sqrt(vSSquare / q_Renamed)
+                    MultipleR(i, j) = Math.Sqrt(vSSquare / q)
 
 
-                    Slope(i_Renamed, j_Renamed) = p / SS
+                    Slope(i, j) = p / SS
 
                     df = NumCase - 1
-                    vSigmaSquare = (q_Renamed - (p ^ 2) / SS) / df
+                    vSigmaSquare = (q - (p ^ 2) / SS) / df
 
                     ' A near-perfect fit leaves a residual variance close to zero, so Prob is set
                     ' to 0 instead of dividing the slope by a vanishing sigma.
                     If vSigmaSquare > 1.0E-10 Then
                         Sigma = Math.Sqrt(vSigmaSquare / SS)
 
-                        t0 = Slope(i_Renamed, j_Renamed) / Sigma
+                        t0 = Slope(i, j) / Sigma
 
-                        Prob(i_Renamed, j_Renamed) = 2 * LANBENO.TArea(Math.Abs(t0), df)
+                        Prob(i, j) = 2 * TArea(Math.Abs(t0), df)
                     Else
-                        Prob(i_Renamed, j_Renamed) = 0
+                        Prob(i, j) = 0
                     End If
 
                     ' Prob and MultipleR are stored only at (i,j), so their upper triangle and
                     ' diagonal are left as the caller gave them. MultipleR equals |p|/Sqrt(SS*q),
                     ' which is the same for either direction of fit.
-                    Slope(j_Renamed, i_Renamed) = p / q_Renamed
+                    Slope(j, i) = p / q
 
                 End If
 
-            Next j_Renamed
-        Next i_Renamed
+            Next j
+        Next i
 
     End Sub
     '-----------------------------------------------------------------
@@ -237,7 +237,7 @@ Partial Module mMathStat
     '   On Error GoTo <LABEL>
     '-----------------------------------------------------------------
     Public Sub SlopeAndInterceptWithMissing(ByRef X() As Double, ByRef Y() As Double, ByVal N As Integer, ByRef Intercept As Double, ByRef Slope As Double, Optional ByVal MissingVal As Double = 0)
-        Dim i_Renamed As Integer
+        Dim i As Integer
         Dim P, Sx, SY, SXPLUSY, Sx2 As Double
         Dim ND As Integer
         P = 0
@@ -246,19 +246,19 @@ Partial Module mMathStat
         SXPLUSY = 0
         Sx2 = 0
         ND = 0
-        For i_Renamed = 0 To N - 1
+        For i = 0 To N - 1
             ' The comparison is exact: a pair is skipped when either value equals MissingVal. With
             ' the default of 0, genuine zero readings are dropped as well.
-            If X(i_Renamed) <> MissingVal AndAlso Y(i_Renamed) <> MissingVal Then
+            If X(i) <> MissingVal AndAlso Y(i) <> MissingVal Then
 
-                P = P + (X(i_Renamed) * Y(i_Renamed))
-                Sx = Sx + X(i_Renamed)
-                SY = SY + Y(i_Renamed)
-                Sx2 = Sx2 + (X(i_Renamed) * X(i_Renamed))
-                SXPLUSY = SXPLUSY + (Y(i_Renamed) * Y(i_Renamed))
+                P = P + (X(i) * Y(i))
+                Sx = Sx + X(i)
+                SY = SY + Y(i)
+                Sx2 = Sx2 + (X(i) * X(i))
+                SXPLUSY = SXPLUSY + (Y(i) * Y(i))
                 ND = ND + 1
             End If
-        Next i_Renamed
+        Next i
         ' This is the same least-squares line as RegLS, written in raw sums over the ND kept
         ' pairs. If ND is 0 or all kept x are equal, the result is NaN or Infinity.
         Slope = (ND * P - Sx * SY) / (ND * Sx2 - Sx * Sx)
@@ -293,7 +293,7 @@ Partial Module mMathStat
     '********************************************************************
     Public Sub Discretize(ByRef SortedStepDiff As Object, ByVal ArraySize As Object, ByRef NumGroup As Object, ByRef dynULimitArray As Object, ByRef dynFreqArray As Object)
         Dim Counter As Integer 'counter on the Xs array
-        Dim i_Renamed As Integer 'counter on the NumGroup
+        Dim i As Integer 'counter on the NumGroup
 
         ReDim dynULimitArray(NumGroup - 1)
         ReDim dynFreqArray(NumGroup - 1)
@@ -307,35 +307,35 @@ Partial Module mMathStat
         GroupInterval = XMax / NumGroup
 
         'ordering
-        For i_Renamed = 0 To NumGroup - 1
+        For i = 0 To NumGroup - 1
 
-            dynULimitArray(i_Renamed) = GroupInterval * (i_Renamed + 1)
+            dynULimitArray(i) = GroupInterval * (i + 1)
 
             ' Counter carries on from bin to bin, relying on the sort order; once every element is
             ' counted, the later bins read nothing.
-            While Counter <= ArraySize - 1 AndAlso SortedStepDiff(Counter) <= dynULimitArray(i_Renamed)
-                dynFreqArray(i_Renamed) = dynFreqArray(i_Renamed) + 1
+            While Counter <= ArraySize - 1 AndAlso SortedStepDiff(Counter) <= dynULimitArray(i)
+                dynFreqArray(i) = dynFreqArray(i) + 1
                 Counter = Counter + 1
             End While
-        Next i_Renamed
+        Next i
 
-        i_Renamed = NumGroup - 1
+        i = NumGroup - 1
         'try to fill up the empty bins
-        While i_Renamed >= 1
-            If dynFreqArray(i_Renamed) < 2 Then
-                dynFreqArray(i_Renamed - 1) = dynFreqArray(i_Renamed - 1) + dynFreqArray(i_Renamed)
+        While i >= 1
+            If dynFreqArray(i) < 2 Then
+                dynFreqArray(i - 1) = dynFreqArray(i - 1) + dynFreqArray(i)
             Else
                 Exit While
             End If
-            i_Renamed = i_Renamed - 1
+            i = i - 1
         End While
         ' Only the trailing sparse bins are folded. The kept last bin takes their counts but keeps
         ' its own upper limit. For example, counts 5,3,1,0 with limits 2.5,5,7.5,10 become counts
         ' 5,4 with limits 2.5,5. Interior bins with fewer than two entries stay as they are.
-        ReDim Preserve dynFreqArray(i_Renamed)
-        ReDim Preserve dynULimitArray(i_Renamed)
+        ReDim Preserve dynFreqArray(i)
+        ReDim Preserve dynULimitArray(i)
         ' NumGroup is passed ByRef and returns the number of bins actually kept.
-        NumGroup = i_Renamed + 1
+        NumGroup = i + 1
     End Sub
 
     '********************************************************************
@@ -365,7 +365,7 @@ Partial Module mMathStat
     '********************************************************************
 
     Public Sub Smooth53(ByVal N As Object, ByRef YArray As Object, ByRef dynSmoothedArray As Object)
-        Dim i_Renamed As Integer
+        Dim i As Integer
 
         ReDim dynSmoothedArray(N - 1)
 
@@ -373,9 +373,9 @@ Partial Module mMathStat
         ' unchanged.
         If N < 5 Then
 
-            For i_Renamed = 0 To N - 1
-                dynSmoothedArray(i_Renamed) = YArray(i_Renamed)
-            Next i_Renamed
+            For i = 0 To N - 1
+                dynSmoothedArray(i) = YArray(i)
+            Next i
 
             Exit Sub
 
@@ -395,12 +395,12 @@ Partial Module mMathStat
 
         'calculate the Third thru N-2nd values
 
-        For i_Renamed = 2 To N - 3
+        For i = 2 To N - 3
             ' The interior weights -3,12,17,12,-3 sum to 35, so a constant series passes through
             ' unchanged. With N = 5 this loop runs only for index 2.
-            dynSmoothedArray(i_Renamed) = (-3 * YArray(i_Renamed - 2)) + (12 * YArray(i_Renamed - 1)) + (17 * YArray(i_Renamed))
-            dynSmoothedArray(i_Renamed) = (dynSmoothedArray(i_Renamed) + (12 * YArray(i_Renamed + 1)) - (3 * YArray(i_Renamed + 2))) / 35
-        Next i_Renamed
+            dynSmoothedArray(i) = (-3 * YArray(i - 2)) + (12 * YArray(i - 1)) + (17 * YArray(i))
+            dynSmoothedArray(i) = (dynSmoothedArray(i) + (12 * YArray(i + 1)) - (3 * YArray(i + 2))) / 35
+        Next i
 
         '(N-1)th Value
         dynSmoothedArray(N - 2) = (2 * YArray(N - 5)) - (8 * YArray(N - 4)) + (12 * YArray(N - 3))
