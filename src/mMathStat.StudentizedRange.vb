@@ -3,7 +3,7 @@ Option Explicit On
 
 Partial Module mMathStat
 
-    Private flg_ChiSq_Warning As Boolean
+    Private flg_qProb_Warning As Boolean
 
     'Returns an array of qCriticalValues() and qProbArray() based on K (upto 100).
     Public Sub qProbPrep(ByVal K As Integer, ByRef qProbArrayOut() As Double, ByRef qPArraySize As Integer, _
@@ -29,7 +29,6 @@ Partial Module mMathStat
 
                 Dim qProbArrayI() As Double
                 Dim qCVArrayI() As Double
-                Dim qPArraySizeI As Integer
                 Dim qCVTable(,) As Double
                 Dim qTableRowCount As Integer
                 Dim qTableColCount As Integer
@@ -128,7 +127,6 @@ Partial Module mMathStat
             Case Else
                 Dim qProbArrayI() As Double
                 Dim qCVArrayI() As Double
-                Dim qPArraySizeI As Integer
                 Dim qCVTable(,) As Double
                 Dim qTableRowCount As Integer
                 Dim qTableColCount As Integer
@@ -160,7 +158,6 @@ Partial Module mMathStat
         Dim qPArraySize As Integer
         Dim qProbArray() As Double = {}
         Dim qCVArray() As Double = {}
-        Dim Alpha As Double
 
         ' Below two groups there is no range. 9 is returned after RaiseErr and lies outside 0..1,
         ' so callers must not treat it as a probability.
@@ -170,9 +167,9 @@ Partial Module mMathStat
         ElseIf K > 100 Then
             ' Nothing here clears the flag, so the notice is shown at most once until something
             ' resets it.
-            If Not flg_ChiSq_Warning Then
+            If Not flg_qProb_Warning Then
                 MsgBox("k > 100 Probability of q is computed by extrapolation. Not valid for k values larger than 900 (k values are shown in the output).", MsgBoxStyle.Information)
-                flg_ChiSq_Warning = True
+                flg_qProb_Warning = True
             End If
             qPArraySize = 8
             ReDim qCVArray(qPArraySize - 1)
@@ -213,7 +210,6 @@ Partial Module mMathStat
     Public Function GetqCV(ByVal K As Integer, ByVal Alpha As Double) As Double
         Dim qProbArrayI() As Double = {}
         Dim qCVArrayI() As Double = {}
-        Dim qPArraySizeI As Integer = 0
         Dim qCVTable(,) As Double = New Double(-1, -1) {}
         Dim qTableRowCount As Integer = 0
         Dim qTableColCount As Integer = 0
@@ -244,118 +240,117 @@ Partial Module mMathStat
 
         Dim nVar As Integer = 2
         Dim i As Integer
-        Dim sg As Double
-        Dim fA As Double
-        Dim repPos1Var As Integer
-        Dim reppos1 As Integer
-        Dim rtn As Double
-        Dim lenOpt As Integer
-        Dim lenFixed As Integer
-        Dim sLine As String
+        Dim FRatio As Double
+        Dim Prob As Double
+        Dim MinLoc As Integer
+        Dim Col As Integer
+        Dim Min As Double
+        Dim Wide As Integer
+        Dim WideBest As Integer
+        Dim StrLine As String
 
-        ' rtn and repPos1Var end up as the smaller variance and its index. On a tie, index 0 is
+        ' Min and MinLoc end up as the smaller variance and its index. On a tie, index 0 is
         ' marked best fit.
         If varArray(0) > varArray(1) Then
-            sg = varArray(0) / varArray(1)
-            fA = FArea(DFArray(0), DFArray(1), sg)
-            rtn = varArray(1)
-            repPos1Var = 1
+            FRatio = varArray(0) / varArray(1)
+            Prob = FArea(DFArray(0), DFArray(1), FRatio)
+            Min = varArray(1)
+            MinLoc = 1
         Else
-            sg = varArray(1) / varArray(0)
-            fA = FArea(DFArray(1), DFArray(0), sg)
-            rtn = varArray(0)
-            repPos1Var = 0
+            FRatio = varArray(1) / varArray(0)
+            Prob = FArea(DFArray(1), DFArray(0), FRatio)
+            Min = varArray(0)
+            MinLoc = 0
         End If
 
         sOutStr = sOutStr & "F-test of the difference between two variances." & vbNewLine
         sOutStr = sOutStr & "===================================================================" & vbNewLine
         ' When the smaller variance is not positive, no F ratio is reported and only the variances
         ' are listed.
-        If rtn > 0 Then
+        If Min > 0 Then
             'q-test in this sub is contrary to the Dixon's test in that *s1²
             'must be the numerator in the test ratio (q). Therefore, the high values, etc
             'need not be in the numerator (say s**2). Besides, s1²/sws1² as the test ratio, must
             'be a minimum value of 1 which cannot be said about s**2/s². Therefore, returning
             'max value of q does not make sense in the q-test
             If OptArray Is Nothing Then
-                ' lenFixed is the width of the best-fit row: the 7-wide label, the 11-wide
+                ' WideBest is the width of the best-fit row: the 7-wide label, the 11-wide
                 ' variance (plus a 14-wide OptArray field when given), "  <--Best-fit" and
                 ' vbNewLine.
-                sOutStr = sOutStr & mStrUtil.FmtStr(sVarArrayHeadingMax7, 7, True) & "   Variance          F       ProbF" & vbNewLine
-                lenFixed = 33
+                sOutStr = sOutStr & FmtStr(sVarArrayHeadingMax7, 7, True) & "   Variance          F       ProbF" & vbNewLine
+                WideBest = 33
             Else
-                sOutStr = sOutStr & mStrUtil.FmtStr(sVarArrayHeadingMax7, 7, True) & mStrUtil.FmtStr(OptArrayHeadingMax14, 14, False) & "   Variance          F       ProbF" & vbNewLine
-                lenFixed = 47
+                sOutStr = sOutStr & FmtStr(sVarArrayHeadingMax7, 7, True) & FmtStr(OptArrayHeadingMax14, 14, False) & "   Variance          F       ProbF" & vbNewLine
+                WideBest = 47
             End If
 
-            lenOpt = lenFixed + 10
+            Wide = WideBest + 10
             ' Mid never lengthens a string, so each row is written into a space-filled buffer that
-            ' is pre-sized. The best-fit row is lenFixed wide (7+11+13+2 = 33, or 47 with the
+            ' is pre-sized. The best-fit row is WideBest wide (7+11+13+2 = 33, or 47 with the
             ' extra column) and the other row is ten wider for the F and ProbF fields (43 or 57).
             ' For two variances without OptArray that gives 43 + 33 = 76 characters.
-            sLine = Space(lenOpt * (nVar - 1) + lenFixed)
-            reppos1 = 1
+            StrLine = Space(Wide * (nVar - 1) + WideBest)
+            Col = 1
             For i = 0 To nVar - 1
-                If i = repPos1Var Then 'Null Hypothesis is that the Var with
+                If i = MinLoc Then 'Null Hypothesis is that the Var with
                     If OptArray Is Nothing Then
-                        ' Mid with Integer.MaxValue overwrites from reppos1 to the end of the
-                        ' buffer at most. A field wider than mStrUtil.NF's stated width would push
-                        ' text past the buffer and be cut off.
-                        Mid(sLine, reppos1, Integer.MaxValue) = mStrUtil.FmtStr(CStr(i + 1), 7, True) & mStrUtil.NF(varArray(i), 11, 5) & "  <--Best-fit" & vbNewLine
+                        ' Mid overwrites from Col to the end of the buffer at most. A field
+                        ' wider than NF's stated width would push text past the buffer and be
+                        ' cut off.
+                        Mid(StrLine, Col) = FmtStr(i + 1, 7, True) & NF(varArray(i), 11, 5) & "  <--Best-fit" & vbNewLine
                     Else
-                        Mid(sLine, reppos1, Integer.MaxValue) = mStrUtil.FmtStr(CStr(i + 1), 7, True) & mStrUtil.NF(OptArray(i), 14, 5) & mStrUtil.NF(varArray(i), 11, 5) & "  <--Best-fit" & vbNewLine
+                        Mid(StrLine, Col) = FmtStr(i + 1, 7, True) & NF(OptArray(i), 14, 5) & NF(varArray(i), 11, 5) & "  <--Best-fit" & vbNewLine
                     End If
                     ' Advancing by exactly the row width just written keeps the next row from
                     ' overwriting this one.
-                    reppos1 = reppos1 + lenFixed
+                    Col = Col + WideBest
                     'lowest variance is the best fit!
                 Else
                     ' Dividing by the smaller variance keeps the ratio at 1 or above. The larger
                     ' variance's degrees of freedom go first to FArea.
-                    sg = varArray(i) / rtn
-                    fA = FArea(DFArray(i), DFArray(repPos1Var), sg)
+                    FRatio = varArray(i) / Min
+                    Prob = FArea(DFArray(i), DFArray(MinLoc), FRatio)
                     If OptArray Is Nothing Then
-                        Mid(sLine, reppos1, Integer.MaxValue) = mStrUtil.FmtStr(CStr(i + 1), 7, True) & mStrUtil.NF(varArray(i), 11, 5) & mStrUtil.NF(sg, 11, 3) & mStrUtil.NF(fA, 12, 5) & vbNewLine
+                        Mid(StrLine, Col) = FmtStr(i + 1, 7, True) & NF(varArray(i), 11, 5) & NF(FRatio, 11, 3) & NF(Prob, 12, 5) & vbNewLine
                     Else
-                        Mid(sLine, reppos1, Integer.MaxValue) = mStrUtil.FmtStr(CStr(i + 1), 7, True) & mStrUtil.NF(OptArray(i), 14, 5) & mStrUtil.NF(varArray(i), 11, 5) & mStrUtil.NF(sg, 11, 3) & mStrUtil.NF(fA, 12, 5) & vbNewLine
+                        Mid(StrLine, Col) = FmtStr(i + 1, 7, True) & NF(OptArray(i), 14, 5) & NF(varArray(i), 11, 5) & NF(FRatio, 11, 3) & NF(Prob, 12, 5) & vbNewLine
                     End If
-                    reppos1 = reppos1 + lenOpt
+                    Col = Col + Wide
                 End If
             Next i
         Else
             If OptArray Is Nothing Then
-                sOutStr = sOutStr & mStrUtil.FmtStr(sVarArrayHeadingMax7, 7, True) & "   Variance" & vbNewLine
-                lenFixed = 20
-                lenOpt = 33
+                sOutStr = sOutStr & FmtStr(sVarArrayHeadingMax7, 7, True) & "   Variance" & vbNewLine
+                Wide = 20
+                WideBest = 33
             Else
-                sOutStr = sOutStr & mStrUtil.FmtStr(sVarArrayHeadingMax7, 7, True) & mStrUtil.FmtStr(OptArrayHeadingMax14, 14, False) & "   Variance" & vbNewLine
-                lenFixed = 34
-                lenOpt = 47
+                sOutStr = sOutStr & FmtStr(sVarArrayHeadingMax7, 7, True) & FmtStr(OptArrayHeadingMax14, 14, False) & "   Variance" & vbNewLine
+                Wide = 34
+                WideBest = 47
             End If
-            ' In this branch the names swap roles: lenOpt (33 or 47) is the width of the best-fit
-            ' row and lenFixed (20 or 34) is the width of a plain row. For example, 20 + 33 = 53
-            ' characters without OptArray.
-            sLine = Space(lenFixed * (nVar - 1) + lenOpt)
-            reppos1 = 1
+            ' Here a plain row is Wide (20 or 34) and the best-fit row WideBest (33 or 47)
+            ' characters. For example, 20 + 33 = 53 characters without OptArray.
+            StrLine = Space(Wide * (nVar - 1) + WideBest)
+            Col = 1
             For i = 0 To nVar - 1
-                If i = repPos1Var Then
+                If i = MinLoc Then
                     If OptArray Is Nothing Then
-                        Mid(sLine, reppos1, Integer.MaxValue) = mStrUtil.FmtStr(CStr(i + 1), 7, True) & mStrUtil.NF(varArray(i), 11, 5) & "  <--Best-fit" & vbNewLine
+                        Mid(StrLine, Col) = FmtStr(i + 1, 7, True) & NF(varArray(i), 11, 5) & "  <--Best-fit" & vbNewLine
                     Else
-                        Mid(sLine, reppos1, Integer.MaxValue) = mStrUtil.FmtStr(CStr(i + 1), 7, True) & mStrUtil.NF(OptArray(i), 14, 5) & mStrUtil.NF(varArray(i), 11, 5) & "  <--Best-fit" & vbNewLine
+                        Mid(StrLine, Col) = FmtStr(i + 1, 7, True) & NF(OptArray(i), 14, 5) & NF(varArray(i), 11, 5) & "  <--Best-fit" & vbNewLine
                     End If
-                    reppos1 = reppos1 + lenOpt
+                    Col = Col + WideBest
                 Else
                     If OptArray Is Nothing Then
-                        Mid(sLine, reppos1, Integer.MaxValue) = mStrUtil.FmtStr(CStr(i + 1), 7, True) & mStrUtil.NF(varArray(i), 11, 5) & vbNewLine
+                        Mid(StrLine, Col) = FmtStr(i + 1, 7, True) & NF(varArray(i), 11, 5) & vbNewLine
                     Else
-                        Mid(sLine, reppos1, Integer.MaxValue) = mStrUtil.FmtStr(CStr(i + 1), 7, True) & mStrUtil.NF(OptArray(i), 14, 5) & mStrUtil.NF(varArray(i), 11, 5) & vbNewLine
+                        Mid(StrLine, Col) = FmtStr(i + 1, 7, True) & NF(OptArray(i), 14, 5) & NF(varArray(i), 11, 5) & vbNewLine
                     End If
-                    reppos1 = reppos1 + lenFixed
+                    Col = Col + Wide
                 End If
             Next i
         End If
-        sOutStr = sOutStr & sLine & "===================================================================" & mStrUtil.CRCR
+        sOutStr = sOutStr & StrLine & "===================================================================" & CRCR
     End Sub
 
 End Module
