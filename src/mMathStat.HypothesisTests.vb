@@ -49,7 +49,7 @@ Partial Module mMathStat
     Public Sub MannWhitney(ByRef XArray As Double(), ByRef YArray As Double(), ByVal NumX As Integer, _
                            ByVal NumY As Integer, ByRef NameX As String, ByRef NameY As String, _
                              ByRef U As Integer, ByRef Prob As Double, ByVal bTwoTailed As Boolean, ByRef sOut As String)
-        Dim CumDensi As Double(), i As Integer, n As Integer, n1 As Integer, n0 As Integer, tempSum As Double
+        Dim CumDensi As Double(), i As Integer, n As Integer, n1 As Integer, n0 As Integer
         Dim tempAry1 As Double(), rankArray As Integer(), meanX As Double, meanY As Double, SDX As Double, SDY As Double
         Dim iWidth As Integer = Len(XArray(0))
 
@@ -109,8 +109,8 @@ Partial Module mMathStat
                                   ByVal DF As Integer, ByRef OutStr As String, ByRef X2 As Double(), ByRef G As Double())
         Dim i As Integer
         Dim pXMas As Double, pGMas As Double
-        Dim obsNErrMas As Double, expNErrMas As Double
-        Dim obsN As Integer, expN As Double, X2Mas As Double, GMass As Double
+        Dim obsNErrMas As Double
+        Dim X2Mas As Double, GMass As Double
         Dim sumObsN, sumExpN As Double
 
         ' DF comes from the caller and is not derived from N.
@@ -151,12 +151,10 @@ Partial Module mMathStat
      ByRef sX1Name As String, ByRef sX2Name As String, ByRef sOut As String, Optional ByRef FreqArray As Object = Nothing, _
      Optional ByVal NumDecimal As Integer = 4, Optional ByVal bOut As Boolean = True, Optional ByRef ResultArray As Object = Nothing)
         ' maxInX starts at X1(0), so NumCase must be at least 1.
-        Dim i As Integer, NC As Integer, diffX As Double(), maxInX As Double = X1(0), bEqualfreq As Boolean
+        Dim i As Integer, diffX As Double(), maxInX As Double = X1(0), bEqualfreq As Boolean
         Dim meanX1 As Double, meanX2 As Double, meanD As Double, varD As Double, sumX1 As Double, sumX2 As Double
         Dim sumDD As Double, SE As Double, tValue As Double, pValue As Double, DF As Integer, nWidth As Integer
-        Dim StrX1 As String, StrX2 As String, SumFreq As Integer, sTemp1 As String, iLineLen As Integer
-        Dim sumObsX As Double, sumExpX As Double
-        Dim sumObsXMas As Double, sumExpXMas As Double
+        Dim StrX1 As String, SumFreq As Integer, sTemp1 As String, iLineLen As Integer
         Dim sumD As Double
 
         ReDim diffX(NumCase - 1)
@@ -291,12 +289,12 @@ Partial Module mMathStat
 
     Public Sub IdentifyKeyX(ByRef sYXFile As String, ByVal NumX As Integer, ByVal NumCase As Integer, _
                             ByVal minR1 As Double, ByVal minR2 As Double, Optional ByRef bVarInRow As Boolean = True)
-        Dim NumKeyX As Integer, datStr As String, lineStr As String, lineEnd As String, firstStr As String
-        Dim keyY(NumCase - 1) As Double, corXY(1, NumCase - 1) As Double, yValue(NumCase - 1) As Double, varName As String
+        Dim datStr As String, lineEnd As String, firstStr As String
+        Dim keyY(NumCase - 1) As Double, corXY(1, NumCase - 1) As Double, yValue(NumCase - 1) As Double
 
         Dim findKeyArray(NumX - 1) As Integer, i As Integer, j As Integer, itemAry() As String
         Dim tempRcdAry() As String
-        Dim iCol As Integer, avg As Double, corR(NumCase - 1, NumX - 1) As Double
+        Dim corR(NumCase - 1, NumX - 1) As Double
 
         ' The whole file is read into memory at once.
         datStr = System.IO.File.ReadAllText(sYXFile)

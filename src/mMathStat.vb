@@ -150,7 +150,6 @@ Partial Module mMathStat
         ' Ref:      Zar
         Dim i As Integer, j As Integer
 
-        Dim rXYi As Double
         Dim CrossProd As Double
 
         Dim TempSumXi As Double
@@ -251,7 +250,7 @@ Partial Module mMathStat
         ' Object:   Construct corr mat and index and coVar to monitor the corr struct.
         '           Use summary stat method: r=Ssxy/(Ssx*Ssy)^.5.
         Dim i As Long, j As Long, k As Long
-        Dim TempCorr As Double, TempSSxy As Double, TempSScp As Double
+        Dim TempSSxy As Double, TempSScp As Double
         Dim Temp_a As Double, Temp_b As Double, Temp_c As Double, Temp_d As Double, Temp_e As Double
         ' Only the strict lower triangle (i > j) is written. The diagonal and the upper triangle
         ' of OutCorrMat are left as they were.
@@ -352,7 +351,6 @@ Partial Module mMathStat
         ' Inputs:   DataMatVarInCol, Datamat with vars in cols; Col1, Col2, Ind for each var; MissingVal, the missing value.
         ' Output:   BigR, big R, the correlation coefficient.
         Dim RowInd As Integer
-        Dim NumNonzero As Integer
         Dim BigR As Double
         Dim TempN As Integer, TempSSxy As Double, TempSSx As Double, TempSSy As Double
         Dim TempSumX As Double, TempSumX2 As Double, TempSumY As Double, TempSumY2 As Double, TempSumXY As Double
@@ -403,7 +401,7 @@ Partial Module mMathStat
         ' Input:    InMatCol, Datamat with vars in col; MissingVal, the missing value.
         ' Output:   CorrMat(,), the correlation coeffient, Slope(,) and Intercept(,) for each pair of vars
         Dim NotDoTheCalculation As Boolean
-        Dim TempSSxy As Double, TempSSxAndy As Double
+        Dim TempSSxy As Double
         Dim i As Long, j As Long, k As Long, n As Long
         Dim TempSumX As Double, TempSumX2 As Double, TempSumY As Double, TempSumY2 As Double, TempSumXY As Double
         Dim XStError As Double, YStError As Double, TempVal As Double
@@ -538,10 +536,8 @@ Partial Module mMathStat
         ' Inputs:   DataMatVarInCol, Datamat with vars in cols; Col1, Col2, Ind for each var; MissingVal, the missing value.
         ' Output:   the covariance.
         Dim RowInd As Integer
-        Dim NumNonzero As Integer
-        Dim BigR As Double
-        Dim TempN As Integer, TempSScp As Double, TempSScpX As Double, TempSScpY As Double
-        Dim TempSumX As Double, TempSumX2 As Double, TempSumY As Double, TempSumY2 As Double, TempSumXY As Double
+        Dim TempN As Integer
+        Dim TempSumX As Double, TempSumY As Double, TempSumXY As Double
 
         For RowInd = 0 To NumRow - 1
             If DataMatVarInCol(RowInd, Col1) <> MissingVal AndAlso DataMatVarInCol(RowInd, Col2) <> MissingVal Then
@@ -562,10 +558,8 @@ Partial Module mMathStat
         ' Inputs:   DataMatVarInCol, Datamat with vars in cols; Col1, Col2, Ind for each var; MissingVal, the missing value.
         ' Output:   the sample covariance.
         Dim RowInd As Integer
-        Dim NumNonzero As Integer
-        Dim BigR As Double
-        Dim TempN As Integer, TempSScp As Double, TempSScpX As Double, TempSScpY As Double
-        Dim TempSumX As Double, TempSumX2 As Double, TempSumY As Double, TempSumY2 As Double, TempSumXY As Double
+        Dim TempN As Integer
+        Dim TempSumX As Double, TempSumY As Double, TempSumXY As Double
 
         For RowInd = 0 To NumRow - 1
             If DataMatVarInCol(RowInd, Col1) <> MissingVal AndAlso DataMatVarInCol(RowInd, Col2) <> MissingVal Then
@@ -690,9 +684,6 @@ Partial Module mMathStat
                         CPMat(j, i) = CPMat(j, i) + (InMat(j, k) - OutMultMean(j)) * (InMat(i, k) - OutMultMean(i))
                     Next
                 Next
-            Next
-            For j = 0 To NumVar - 1
-                OutMultMean(j) = OutMultMean(j)
             Next
         End If
 
@@ -825,7 +816,7 @@ Partial Module mMathStat
 
     Function TetraNomial(Numerator As Long, Denom1 As Long, Denom2 As Long, Denom3 As Long, Denom4 As Long) As Object
         ' Object:   Return the value of a tetranomial with denominator Denom=Denom1!/(Denom2!*Denom3!*Denom4!)
-        Dim TempVal As Double, Denom As Double
+        Dim TempVal As Double
 
         ' The sum is formed in log space, so the large factorials in the terms do not have to fit
         ' in a Double. The result is Numerator! / (Denom1! * Denom2! * Denom3! * Denom4!).
