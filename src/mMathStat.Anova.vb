@@ -1,8 +1,6 @@
 Option Strict Off
 Option Explicit On
 
-Imports VB = Microsoft.VisualBasic
-
 Partial Module mMathStat
 
 
@@ -64,7 +62,7 @@ Partial Module mMathStat
 		H = C / F
 		' H cannot be negative except by rounding, so it is clamped to zero before the chi-square
 		' lookup.
-		Prob = 1 - ChiSqd(ArraySize - 1, VB.IIf(H < 0, 0, H))
+		Prob = 1 - ChiSqd(ArraySize - 1, IIf(H < 0, 0, H))
 		
 		sOutStr = "===================================================================" & vbCrLf
 		

@@ -34,7 +34,7 @@ Partial Module mMathStat
 
         ' On a size mismatch only the message is shown and OutMat is left unchanged.
         If ArraySize <> NumRow * NumCol Then
-            MsgBox("Sub: Array2Mat for reading an array into a matrix." & CRCR & "The array has " & CStr(ArraySize) & " elements, which is not equal to the product of input number of rows (" & CStr(NumRow) & ") and columns (" & CStr(NumCol) & ") for the matrix.")
+            MsgBox("Sub: Array2Mat for reading an array into a matrix." & CRCR & "The array has " & ArraySize & " elements, which is not equal to the product of input number of rows (" & NumRow & ") and columns (" & NumCol & ") for the matrix.")
             Exit Sub
         End If
 
@@ -446,10 +446,10 @@ ContinueFromHere:
         ' in repeated calls, such as from sum to avg and variance.
         '------------------------------------------------------------------------
         Dim i As Integer
-        Dim Total, Mean As Double
+        Dim Total As Double
         ' Zero cases give a sum of 0.
         If NumCase = 0 Then Sum = 0 : Exit Function
-        Total = 0# : Mean = 0#
+        Total = 0#
 
         For i = 0 To NumCase - 1
             Total = Total + NumArray(i)

@@ -106,7 +106,7 @@ Partial Module mMathStat
                 'if jump is not less than threshold, the end of the group is found
                 If GroupLen > 1 Then
                     'at the end of each group, the rank values is calculated and assigned
-                    RankVal = CDbl(SeriesAdd(iGroupStart, I)) / GroupLen
+                    RankVal = SeriesAdd(iGroupStart, I) / GroupLen
                     ' Ranks are 1-based, so 0-based positions iGroupStart-1 to I-1 share the mean
                     ' of ranks iGroupStart to I.
                     For J = iGroupStart - 1 To I - 1
@@ -124,7 +124,7 @@ Partial Module mMathStat
         Next I
         If GroupLen > 1 Then
             'at the end of each group, the rank value is calculated and assigned
-            RankVal = CDbl(SeriesAdd(iGroupStart, I)) / GroupLen
+            RankVal = SeriesAdd(iGroupStart, I) / GroupLen
             For J = iGroupStart - 1 To I - 1
                 InArray(J) = RankVal
             Next
@@ -162,7 +162,7 @@ Partial Module mMathStat
                 RangeLast = RangeFirst + GroupLen - 1.0#
                 ' Each entry stands for Freq(i) observations, so a group covers GroupLen rank
                 ' positions. Example: 3 (freq 2), 7 (freq 1) gives 3 -> 1.5 and 7 -> 3.
-                GroupRankValue = CDbl(SeriesAdd(RangeFirst, RangeLast)) / GroupLen
+                GroupRankValue = SeriesAdd(RangeFirst, RangeLast) / GroupLen
                 'all elements from the origina to the new group has the same rank value
                 For J = IndFirst To I - 1
                     InArray(J) = GroupRankValue
@@ -174,7 +174,7 @@ Partial Module mMathStat
             End If
         Next I
         RangeLast = RangeFirst + GroupLen - 1.0#
-        GroupRankValue = CDbl(SeriesAdd(RangeFirst, RangeLast)) / GroupLen
+        GroupRankValue = SeriesAdd(RangeFirst, RangeLast) / GroupLen
         'all elements from the originato the new group has the same rank value
         For J = IndFirst To I - 1
             InArray(J) = GroupRankValue

@@ -307,17 +307,17 @@ Partial Module mMathStat
                 Prob(i) = GetqProb(j - i + 1, q(i))
                 If Prob(i) < 0.001 Then
                     Mid(strLine, StrPos) = _
-                        FmtStr(CStr(k(i) + 1) & " vs. " & CStr(k(j) + 1), 15, True) & _
+                        FmtStr((k(i) + 1) & " vs. " & (k(j) + 1), 15, True) & _
                         NF(Diff_LogVar, 13, 5) & _
                         NF(q(i), 11, 4) & NF(j - i + 1, 4, 0) & "  < 0.001" & vbCrLf
                 ElseIf Prob(i) > 0.5 Then
                     Mid(strLine, StrPos) = _
-                        FmtStr(CStr(k(i) + 1) & " vs. " & CStr(k(j) + 1), 15, True) & _
+                        FmtStr((k(i) + 1) & " vs. " & (k(j) + 1), 15, True) & _
                         NF(Diff_LogVar, 13, 5) & _
                         NF(q(i), 11, 4) & NF(j - i + 1, 4, 0) & "    > 0.5" & vbCrLf
                 Else
                     Mid(strLine, StrPos) = _
-                        FmtStr(CStr(k(i) + 1) & " vs. " & CStr(k(j) + 1), 15, True) & _
+                        FmtStr((k(i) + 1) & " vs. " & (k(j) + 1), 15, True) & _
                         NF(Diff_LogVar, 13, 5) & _
                         NF(q(i), 11, 4) & NF(j - i + 1, 4, 0) & _
                         NF(Prob(i), 9, 4) & vbCrLf
@@ -402,17 +402,17 @@ Partial Module mMathStat
                 Prob = GetqProb(iStep, q)
                 If Prob < 0.001 Then
                     sOutStr = sOutStr & _
-                        FmtStr(CStr(k(i) + 1) & " vs. " & CStr(k(j) + 1), 15, True) & _
+                        FmtStr((k(i) + 1) & " vs. " & (k(j) + 1), 15, True) & _
                         NF(Diff_Mean, 13, 5) & _
                         NF(q, 11, 4) & NF(j - i + 1, 4, 0) & "  < 0.001" & vbCrLf
                 ElseIf Prob > 0.5 Then
                     sOutStr = sOutStr & _
-                        FmtStr(CStr(k(i) + 1) & " vs. " & CStr(k(j) + 1), 15, True) & _
+                        FmtStr((k(i) + 1) & " vs. " & (k(j) + 1), 15, True) & _
                         NF(Diff_Mean, 13, 5) & _
                         NF(q, 11, 4) & NF(j - i + 1, 4, 0) & "    > 0.5" & vbCrLf
                 Else
                     sOutStr = sOutStr & _
-                        FmtStr(CStr(k(i) + 1) & " vs. " & CStr(k(j) + 1), 15, True) & _
+                        FmtStr((k(i) + 1) & " vs. " & (k(j) + 1), 15, True) & _
                         NF(Diff_Mean, 13, 5) & _
                         NF(q, 11, 4) & NF(j - i + 1, 4, 0) & _
                         NF(Prob, 9, 4) & vbCrLf
