@@ -436,10 +436,10 @@ Module mStatDistr
         ' of 0.5, DensFX about 0.3033 and DistFX about 0.3935.
         Tmp1 = 1 / Beta
         If Tmp1 < 0 Or Time1 < 0 Then
-            Dim RaiseErr As String
-            RaiseErr = "The inputed values for Beta,or Time to first event are invalid." & vbCrLf & " Beta = " & Str(Beta) & "; Time to first event = " & Str(Time1)
+            Dim ErrStr As String
+            ErrStr = "The inputed values for Beta,or Time to first event are invalid." & vbCrLf & " Beta = " & Str(Beta) & "; Time to first event = " & Str(Time1)
             ' On invalid input, DensFX and DistFX keep the values passed in.
-            Call mErrHandler.RaiseErr("ExpPD", RaiseErr)
+            Call mErrHandler.RaiseErr("ExpPD", ErrStr)
             Exit Sub
         End If
         Tmp2 = Math.Exp(-Tmp1 * Time1)
@@ -509,7 +509,7 @@ Module mStatDistr
 
         Dim Coef As Double
         Dim InitialN As Double
-        Dim RaiseErr As String
+        Dim ErrStr As String
 
         ' Sums the series P(a, y) = exp(-y) y^a / Gamma(a + 1) * sum over n of y^n / ((a + 1)...(a
         ' + n)) until a term drops below 1E-7 of the running total. For a = 1 and y = 1 the sum is
@@ -538,8 +538,8 @@ Module mStatDistr
         Exit Function
 
 IncGammaRatio_Err:
-        RaiseErr = "P or Y values invalid." & vbCrLf & " P = " & Str(P) & "; Y = " & Str(Y) & "Function: IncGammaRatio"
-        Call mErrHandler.RaiseErr("IncGammaRatio", RaiseErr)
+        ErrStr = "P or Y values invalid." & vbCrLf & " P = " & Str(P) & "; Y = " & Str(Y) & "Function: IncGammaRatio"
+        Call mErrHandler.RaiseErr("IncGammaRatio", ErrStr)
         Return 0
     End Function
     '
@@ -636,19 +636,19 @@ IncGammaRatio_Err:
     Dim Tmp2 As Double
     Dim A As Double
     Dim Coef As Double
-    Dim RaiseErr As String
+    Dim ErrStr As String
 
         ' Returns the lower cumulative probability P(chi-square <= XChi). Callers take 1 - ChiSqd
         ' as the p-value. DF below 1 or a negative XChi is reported, and 0 is returned. DF = 2 and
         ' XChi = 2 give 1 - 1/e, about 0.632.
         If DF < 1 Or Int(DF) < DF Then
-            RaiseErr = "Input values invalid." & vbCrLf & "DF = " & Str(DF) & "; Chi-Square = " & Str(XChi)
-            Call mErrHandler.RaiseErr("ChiSqd", RaiseErr)
+            ErrStr = "Input values invalid." & vbCrLf & "DF = " & Str(DF) & "; Chi-Square = " & Str(XChi)
+            Call mErrHandler.RaiseErr("ChiSqd", ErrStr)
             Exit Function
         End If
         If XChi < 0 Then
-            RaiseErr = "Input values invalid." & vbCrLf & "DF = " & Str(DF) & "; Chi-Square = " & Str(XChi)
-            Call mErrHandler.RaiseErr("ChiSqd", RaiseErr)
+            ErrStr = "Input values invalid." & vbCrLf & "DF = " & Str(DF) & "; Chi-Square = " & Str(XChi)
+            Call mErrHandler.RaiseErr("ChiSqd", ErrStr)
             Exit Function
         End If
 
