@@ -4,14 +4,12 @@
 ''' </summary>
 Module mPlotTree
     ''' <summary>
-    ''' Upper bound 36 gives 37 entries. This count must match the Mod 37 used when a built-in
-    ''' marker is picked.
+    ''' Upper bound 36 gives 37 entries. A built-in marker is picked by its index Mod this length.
     ''' </summary>
     Dim GMarkerType(36) As GMap.NET.WindowsForms.Markers.GMarkerGoogleType
     ''' <summary>
     ''' Upper bound 259 gives 260 entries: 10 colours times 26 letters. Index = colour * 26 +
-    ''' letter, so 27 is brown B. This count must match the Mod 260 used when a custom marker is
-    ''' picked.
+    ''' letter, so 27 is brown B. A custom marker is picked by its index Mod this length.
     ''' </summary>
     Dim mMapMarker(259) As String
     ''' <summary>
@@ -394,7 +392,7 @@ Module mPlotTree
             If bCustomMarker Then
                 ' Wraps large indices, so 265 gives 5 (blue F). Mod keeps the sign of a negative
                 ' input, which gives a negative index, so MarkerTypeInd must be non-negative.
-                iMarkerTypeInd = MarkerTypeInd(i) Mod 260
+                iMarkerTypeInd = MarkerTypeInd(i) Mod mMapMarker.Length
                 ' A new Bitmap is read from disk for every marker on every plot.
                 _marker = New GMap.NET.WindowsForms.Markers.GMarkerGoogle(New GMap.NET.PointLatLng(Lat(i), Lng(i)), _
                                                                           New Bitmap(mMapMarker(iMarkerTypeInd)))
@@ -402,7 +400,7 @@ Module mPlotTree
             Else
                 ' Wraps large indices, so 40 gives 3. A negative input stays negative, the same as
                 ' in the custom branch.
-                iMarkerTypeInd = MarkerTypeInd(i) Mod 37
+                iMarkerTypeInd = MarkerTypeInd(i) Mod GMarkerType.Length
                 _marker = New GMap.NET.WindowsForms.Markers.GMarkerGoogle(New GMap.NET.PointLatLng(Lat(i), Lng(i)), _
                                                                           GMarkerType(iMarkerTypeInd))
                 _marker.ToolTipText = OTUName(i)
@@ -468,12 +466,12 @@ Module mPlotTree
 
         For i = 0 To NumOTU - 1
             If bCustomMarker Then
-                iMarkerTypeInd = MarkerTypeInd(i) Mod 260
+                iMarkerTypeInd = MarkerTypeInd(i) Mod mMapMarker.Length
                 _marker = New GMap.NET.WindowsForms.Markers.GMarkerGoogle(New GMap.NET.PointLatLng(Lat(i), Lng(i)), _
                                                                           New Bitmap(mMapMarker(iMarkerTypeInd)))
                 _marker.ToolTipText = OTUName(i)
             Else
-                iMarkerTypeInd = MarkerTypeInd(i) Mod 37
+                iMarkerTypeInd = MarkerTypeInd(i) Mod GMarkerType.Length
                 _marker = New GMap.NET.WindowsForms.Markers.GMarkerGoogle(New GMap.NET.PointLatLng(Lat(i), Lng(i)), _
                                                                           GMarkerType(iMarkerTypeInd))
                 _marker.ToolTipText = OTUName(i)
@@ -590,12 +588,12 @@ Module mPlotTree
 
         For i = 0 To NumOTU - 1
             If bCustomMarker Then
-                iMarkerTypeInd = MarkerTypeInd(i) Mod 260
+                iMarkerTypeInd = MarkerTypeInd(i) Mod mMapMarker.Length
                 _marker = New GMap.NET.WindowsForms.Markers.GMarkerGoogle(New GMap.NET.PointLatLng(Lat(i), Lng(i)), _
                                                                           New Bitmap(mMapMarker(iMarkerTypeInd)))
                 _marker.ToolTipText = OTUName(i)
             Else
-                iMarkerTypeInd = MarkerTypeInd(i) Mod 37
+                iMarkerTypeInd = MarkerTypeInd(i) Mod GMarkerType.Length
                 _marker = New GMap.NET.WindowsForms.Markers.GMarkerGoogle(New GMap.NET.PointLatLng(Lat(i), Lng(i)), _
                                                                           GMarkerType(iMarkerTypeInd))
                 _marker.ToolTipText = OTUName(i)
