@@ -801,7 +801,7 @@ Module NHTreeRead
         '三棵含所有deep-earlier branch的二叉树，最后面是最近的
         Dim mNHSubTree As String = ""
         Dim mOutThreeTree(2) As MyNode   '3 new branch nodes
-        Dim mSubTreeNode2 As New MyNode
+        Dim mSubTreeNode As New MyNode
         Dim sError As String = ""
         Dim SumBranchLen As Double
         Dim i As Integer
@@ -819,38 +819,38 @@ Module NHTreeRead
         ' subtrees A, B, C.
         Root.Children.RemoveAt(1)
         Root.Children.RemoveAt(0)
-        mSubTreeNode2.Children.Add(mOutThreeTree(0))
-        mSubTreeNode2.Children.Add(mOutThreeTree(1))
-        Root.Children.Add(mSubTreeNode2)
+        mSubTreeNode.Children.Add(mOutThreeTree(0))
+        mSubTreeNode.Children.Add(mOutThreeTree(1))
+        Root.Children.Add(mSubTreeNode)
         OutTreeBranchlen(Root, mNHSubTree, SumBranchLen)
         sOut3Tree = mNHSubTree + ";" + Environment.NewLine
-        mSubTreeNode2.Children.RemoveAt(1)
-        mSubTreeNode2.Children.RemoveAt(0)
+        mSubTreeNode.Children.RemoveAt(1)
+        mSubTreeNode.Children.RemoveAt(0)
         Root.Children.RemoveAt(1)
         Root.Children.RemoveAt(0)
-        mSubTreeNode2.Children.Add(mOutThreeTree(0))
-        mSubTreeNode2.Children.Add(mOutThreeTree(2))
-        Root.Children.Add(mSubTreeNode2)
+        mSubTreeNode.Children.Add(mOutThreeTree(0))
+        mSubTreeNode.Children.Add(mOutThreeTree(2))
+        Root.Children.Add(mSubTreeNode)
         Root.Children.Add(mOutThreeTree(1))
         mNHSubTree = ""
         OutTreeBranchlen(Root, mNHSubTree, SumBranchLen)
         sOut3Tree += mNHSubTree + ";" + Environment.NewLine
-        mSubTreeNode2.Children.RemoveAt(1)
-        mSubTreeNode2.Children.RemoveAt(0)
+        mSubTreeNode.Children.RemoveAt(1)
+        mSubTreeNode.Children.RemoveAt(0)
         Root.Children.RemoveAt(1)
         Root.Children.RemoveAt(0)
-        mSubTreeNode2.Children.Add(mOutThreeTree(1))
-        mSubTreeNode2.Children.Add(mOutThreeTree(2))
-        Root.Children.Add(mSubTreeNode2)
+        mSubTreeNode.Children.Add(mOutThreeTree(1))
+        mSubTreeNode.Children.Add(mOutThreeTree(2))
+        Root.Children.Add(mSubTreeNode)
         Root.Children.Add(mOutThreeTree(0))
         mNHSubTree = ""
         OutTreeBranchlen(Root, mNHSubTree, SumBranchLen)
         sOut3Tree += mNHSubTree + ";" + Environment.NewLine
-        mSubTreeNode2.Children.RemoveAt(1)
-        mSubTreeNode2.Children.RemoveAt(0)
+        mSubTreeNode.Children.RemoveAt(1)
+        mSubTreeNode.Children.RemoveAt(0)
         Root.Children.RemoveAt(1)
         Root.Children.RemoveAt(0)
-        mSubTreeNode2 = Nothing
+        mSubTreeNode = Nothing
         For i = 0 To 2
             mOutThreeTree(i) = Nothing
         Next i
